@@ -918,7 +918,7 @@ AddedAlready:
             semicolonPosition = InStr(Mid$(strPlainText, d), ";")
             Try
                 strPlainText = Left(strPlainText, d - 1) & _
-                ChrW(Integer.Parse(Mid$(strPlainText, d + 3, semicolonPosition - 4), Globalization.NumberStyles.HexNumber)) & _
+                ChrW(Integer.Parse(Mid$(strPlainText, d + 3, semicolonPosition - 4), System.Globalization.NumberStyles.HexNumber)) & _
                 Mid$(strPlainText, d + semicolonPosition)
             Catch st As Exception
                 GoTo EntitiesDone                      ' on error, leave the string alone

@@ -203,9 +203,6 @@ Partial Public Class frmMain
 
     'Support to allow the mouse buttons to go back and forward
 
-    <DllImport("User32.dll", CharSet:=CharSet.Auto, CallingConvention:=CallingConvention.StdCall)> _
-    Public Overloads Shared Function CallNextHookEx(ByVal idHook As Integer, ByVal nCode As Integer, ByVal wParam As Integer, ByVal lParam As IntPtr) As Integer
-    End Function
 
     Private Function MouseHookProc(ByVal nCode As Integer, ByVal wParam As Integer, ByVal lParam As IntPtr) As Integer
         Dim WM_XBUTTONUP As Integer = &H20C
@@ -236,7 +233,6 @@ Partial Public Class frmMain
         Return CallNextHookEx(hHook, nCode, wParam, lParam)
     End Function
 
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Long) As Integer
 
 #End Region
 

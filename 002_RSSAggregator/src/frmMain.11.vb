@@ -8,7 +8,6 @@ Imports System.Text
 Partial Public Class frmMain
 	Inherits System.Windows.Forms.Form
 	
-    Private Const _EM_INVALID As Integer = 16
 
 	''' <summary>
 	''' Writes WeatherDetail.html into userDirectory from the cached location node and opens it. The

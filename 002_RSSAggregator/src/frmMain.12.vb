@@ -9,9 +9,6 @@ Imports System.Security.Permissions
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Declare Function _controlfp Lib "msvcrt.dll" _
-    (ByVal IN_New As Integer, _
-    ByVal IN_Mask As Integer) As Integer
 
     ''' <summary>
     ''' Returns the trimmed text of xmlChild, an XPath relative to xmlLocation. A missing node,

@@ -8,7 +8,6 @@ Partial Public Class frmMain
 
     ' Declare the variables used by the MDI button handler procedures
 
-    Private Const _EM_INVALID As Integer = 16
 
     Private Sub ShowSettings()
         ' An open settings form with a focused control is brought forward instead of a second one

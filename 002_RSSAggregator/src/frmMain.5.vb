@@ -572,7 +572,6 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Enum missed out from .Net libraries "
-    Private Const _EM_INVALID As Int32 = 16
 #End Region
 
 End Class

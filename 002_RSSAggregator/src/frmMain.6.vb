@@ -11,7 +11,6 @@ Imports mshtml
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private Const _EM_INVALID As Integer = 16
 
     ''' <summary>
     ''' Marks the clicked channel's items, or the clicked item, as Track, then recomputes the item,

@@ -344,6 +344,5 @@ Partial Public Class frmMain
 
 #End Region
 
-    Private Const _EM_INVALID As Int32 = &H10
 
 End Class

@@ -10,7 +10,6 @@ Partial Public Class frmMain
     ''' <summary>
     ''' When cast to MessageBoxIcon, 16 is the Hand/Stop/Error icon.
     ''' </summary>
-    Private Const _EM_INVALID As Integer = 16
 
     Private Sub mnuFExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFExport.Click
 

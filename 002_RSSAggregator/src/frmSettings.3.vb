@@ -12,7 +12,6 @@ Imports System.IO
 Partial Public Class frmSettings
     Inherits System.Windows.Forms.Form
 
-    Const _EM_INVALID As Integer = &H10S
 
 #Region " Windows Form Designer generated code "
 #End Region
