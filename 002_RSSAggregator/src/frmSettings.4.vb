@@ -160,7 +160,7 @@ Partial Public Class frmSettings
                 ' An old date, so a server that honours the header still sends the whole body.
                 myHttpWebRequest.IfModifiedSince = New Date(2000, 1, 1)
 
-                SetProxy(myHttpWebRequest, cbProxy.Checked)
+                SetProxy(myHttpWebRequest, Not cbProxy.Checked)
 
                 ' Compression is requested only when it is enabled. The body is then decoded by
                 ' ContentEncoding below.
@@ -375,12 +375,14 @@ StartChannelXMLAlteration:
                     Dim strUpdateUnit As String
                     strUpdateUnit = nodChannel1.SelectSingleNode("UpdateUnit").InnerText
                     If strUpdateUnit = "Weeks" Then
-                        ' CheckDue is built in hours, so Weeks and Days are scaled to hours.
-                        CheckDueUnitMultiplier = 7 * 24
+                        ' CheckDue is built in minutes, as UpdateChannels reckons it.
+                        CheckDueUnitMultiplier = 7 * 24 * 60
                     ElseIf strUpdateUnit = "Days" Then
-                        CheckDueUnitMultiplier = 24
-                    Else
+                        CheckDueUnitMultiplier = 24 * 60
+                    ElseIf strUpdateUnit = "Minutes" Then
                         CheckDueUnitMultiplier = 1
+                    Else
+                        CheckDueUnitMultiplier = 60
                     End If
                     ' Add some randomness into the mix if requested
                     If xmlSettings.DocumentElement.SelectSingleNode("Randomise").InnerText = "1" Then
@@ -393,17 +395,17 @@ StartChannelXMLAlteration:
                     If .SelectSingleNode("CheckDue") Is Nothing Then
                         nodTemp = xmlSettings.CreateElement("CheckDue")
                         ' Example: 2 Days with LastRead at 10:00 gives 48 hours later at 10:00,
-                        ' then shifts by the random minutes. Units other than Weeks and Days use
-                        ' the count as hours. The "s" format writes a sortable date and time.
+                        ' then shifts by the random minutes. Units other than Weeks, Days and
+                        ' Minutes count as hours. The "s" format writes a sortable date and time.
                         nodTemp.InnerText = _
                             CStr(DateAdd(DateInterval.Minute, intRandomOffset, _
-                            (DateAdd(DateInterval.Hour, UpdateInterval * CheckDueUnitMultiplier, _
+                            (DateAdd(DateInterval.Minute, UpdateInterval * CheckDueUnitMultiplier, _
                             CType(.SelectSingleNode("LastRead").InnerText, Date)))).ToString("s"))
                         .AppendChild(nodTemp)
                     Else
                         .SelectSingleNode("CheckDue").InnerText = _
                             CStr(DateAdd(DateInterval.Minute, intRandomOffset, _
-                            (DateAdd(DateInterval.Hour, UpdateInterval * CheckDueUnitMultiplier, _
+                            (DateAdd(DateInterval.Minute, UpdateInterval * CheckDueUnitMultiplier, _
                             CType(.SelectSingleNode("LastRead").InnerText, Date)))).ToString("s"))
 
                     End If
