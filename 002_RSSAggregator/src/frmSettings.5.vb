@@ -13,7 +13,7 @@ Partial Public Class frmSettings
         End If
     End Sub
 
-    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click, btnCancel3.Click, btnCancel4.Click
         blnFormClosing = True
         Me.Close()
     End Sub
@@ -408,7 +408,7 @@ Partial Public Class frmSettings
             End If
             Dim sProxyAuth As String = xmlProxy.SelectSingleNode("ProxyAuthentication").InnerText
             If sProxyAuth = "1" Then
-                rbUseIE.Checked = True
+                rbNoAuth.Checked = True
             ElseIf sProxyAuth = "2" Then
                 rbWindowsAuth.Checked = True
             Else
@@ -509,5 +509,377 @@ Partial Public Class frmSettings
     Private Sub btnCancel2_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel2.Click
         blnFormClosing = True
         Me.Close()
+    End Sub
+
+    Private Sub btnSaveExit4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveExit4.Click
+        If UpdateGeneralSettings() Then
+            blnFormClosing = True
+            Me.Close()
+        End If
+    End Sub
+
+    Private Sub btnSaveExit2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveExit2.Click
+        If UpdateAlertSettings() Then
+            blnFormClosing = True
+            Me.Close()
+        End If
+    End Sub
+
+    Private Sub btnSaveExit3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveExit3.Click
+        If UpdateProxySettings() Then
+            blnFormClosing = True
+            Me.Close()
+        End If
+    End Sub
+
+    Private Sub pnlGeneral_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles pnlGeneral.Validating
+        If Not UpdateGeneralSettings() Then e.Cancel = True
+    End Sub
+
+    Private Sub pnlAlert_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles pnlAlert.Validating
+        If Not UpdateAlertSettings() Then e.Cancel = True
+    End Sub
+
+    Private Sub pnlProxy_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles pnlProxy.Validating
+        If Not UpdateProxySettings() Then e.Cancel = True
+    End Sub
+
+    ''' <summary>
+    ''' Writes the General tab back into xmlSettings, the mirror of its load code, and refreshes the
+    ''' globals that frmNotify sets from it. FALSE keeps the dialog open for a correction.
+    ''' </summary>
+    Public Function UpdateGeneralSettings() As Boolean
+        If blnFormClosing Then Return True
+        Dim strResponse As String = ""
+        Dim xmn As XmlNode = xmlSettings.DocumentElement
+        If rbExternalEncryption.Checked AndAlso (txtEncryptionPassword.Text = "" OrElse txtEncryptionPassword.Text <> txtEncryptionPassword2.Text) Then
+            MessageBox.Show("Enter the same encryption password in both boxes.", _
+                "Encryption password", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            txtEncryptionPassword.Focus()
+            Return False
+        End If
+
+        SaveStyle("MainWindow", sMainTextColour, sMainFont, sinMainFontSize, blnMainFontBold, blnMainFontItalic)
+
+        If rbExternalEncryption.Checked Then
+            ' frmPasswordEntry checks the password typed at start against this value.
+            If Not Encrypt("Jordan Blake" & txtEncryptionPassword.Text, strResponse, txtEncryptionPassword.Text) Then
+                MessageBox.Show("Problem encrypting the password.  Problem is: " & strResponse, _
+                "Encryption problem", MessageBoxButtons.OK)
+                Return False
+            End If
+            SettingNode(xmn, "EncryptedEncryptionPassword").InnerText = strResponse
+            SettingNode(xmn, "EncryptionPassword").InnerText = txtEncryptionPassword.Text
+            xmn.SelectSingleNode("EncryptionOption").InnerText = "3"
+        ElseIf rbInternalEncryption.Checked Then
+            xmn.SelectSingleNode("EncryptionOption").InnerText = "2"
+        Else
+            xmn.SelectSingleNode("EncryptionOption").InnerText = "1"
+        End If
+        If Not EncryptPasswords() Then Return False
+
+        xmn.SelectSingleNode("InactivityInterval").InnerText = CStr(nupdInactivityInterval.Value)
+        xmn.SelectSingleNode("UseExternalBrowser").InnerText = IIf(cbUseExternalBrowser.Checked, "1", "0")
+        xmn.SelectSingleNode("AutoTrack").InnerText = IIf(cbAutoTrack.Checked, "1", "0")
+        xmn.SelectSingleNode("AutoIgnore").InnerText = IIf(cbAutoIgnore.Checked, "1", "0")
+        xmn.SelectSingleNode("Randomise").InnerText = IIf(cbRandomise.Checked, "1", "0")
+        SetFlagNode(xmn, "Minimise", cbMinimise.Checked)
+        SetFlagNode(xmn, "DisableScriptCheck", cbDisableScriptCheck.Checked)
+        SetFlagNode(xmn, "DisableDoubleRunningCheck", cbDisableDoubleRunningCheck.Checked)
+
+        ' Unticking removes the user's Startup shortcut; the installer makes it.
+        If Not cbAutoStart.Checked Then
+            Try
+                File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Startup), "WELTENOR RSS Aggregator.lnk"))
+            Catch ex As Exception
+            End Try
+        End If
+
+        If rbDownloadNone.Checked Then
+            SetFlagNode(xmn, "DownloadControl", False)
+        Else
+            Dim xmnDownload As XmlNode = SettingNode(xmn, "DownloadControl")
+            SettingNode(xmnDownload, "BitTorrentCommand").InnerText = txtBitTorrent.Text
+            SettingNode(xmnDownload, "State").InnerText = IIf(rbDownloadAll.Checked, "Auto", "Manual")
+            SettingNode(xmnDownload, "ImmediateLimit").InnerText = CStr(nupdImmediateLimit.Value * 1024)
+            ' WithinTimeLimit reads both ends of the window together.
+            SetFlagNode(xmnDownload, "TimeLimitFrom", cbTimeLimit1.SelectedIndex > 0 AndAlso cbTimeLimit2.SelectedIndex > 0)
+            SetFlagNode(xmnDownload, "TimeLimitTo", cbTimeLimit1.SelectedIndex > 0 AndAlso cbTimeLimit2.SelectedIndex > 0)
+            If Not xmnDownload.SelectSingleNode("TimeLimitFrom") Is Nothing Then
+                xmnDownload.SelectSingleNode("TimeLimitFrom").InnerText = cbTimeLimit1.Text
+                xmnDownload.SelectSingleNode("TimeLimitTo").InnerText = cbTimeLimit2.Text
+            End If
+            SettingNode(xmnDownload, "Directory").InnerText = txtDownloadDir.Text
+        End If
+
+        useExternalBrowser = cbUseExternalBrowser.Checked
+        disableScriptCheck = cbDisableScriptCheck.Checked
+        allowAutomaticDownloads = rbDownloadAll.Checked
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes the Alert settings tab back into xmlSettings, the mirror of its load code, and
+    ''' refreshes the globals that frmNotify sets from it.
+    ''' </summary>
+    Public Function UpdateAlertSettings() As Boolean
+        If blnFormClosing Then Return True
+        Dim xmn As XmlNode = xmlSettings.DocumentElement
+        SetFlagNode(xmn, "DisableAlerts", cbAlertDisable.Checked)
+        SetFlagNode(xmn, "DisableNormalAlerts", cbDisableNormalAlerts.Checked)
+        SaveStyle("NormalAlert", sNormTextColour, sNormFont, sinNormFontSize, blnNormFontBold, blnNormFontItalic, sNormWindowColour, nupdNormOpacity.Value)
+        SaveStyle("FlashAlert", sFlashTextColour, sFlashFont, sinFlashFontSize, blnFlashFontBold, blnFlashFontItalic, sFlashWindowColour, nupdFlashOpacity.Value)
+        SaveStyle("DownloadAlert", sDownloadTextColour, sDownloadFont, sinDownloadFontSize, blnDownloadFontBold, blnDownloadFontItalic, sDownloadWindowColour, nupdDownloadOpacity.Value)
+        xmn.SelectSingleNode("AlertPosition").InnerText = CStr(ChosenPosition())
+        xmn.SelectSingleNode("BeepOnAlert").InnerText = IIf(rbNoSound.Checked, "0", IIf(rbBeep.Checked, "1", "2"))
+        If rbSelect.Checked Then SettingNode(xmn, "SoundFile").InnerText = capSoundFile.Text
+        SettingNode(xmn, "AlertMargin").InnerText = CStr(nupdAlertMargin.Value)
+        SetFlagNode(xmn, "DisableVista3D", Not cbVistaEffect.Checked)
+
+        suppressAlerts = cbAlertDisable.Checked
+        suppressNormalAlerts = cbDisableNormalAlerts.Checked
+        alertMargin = nupdAlertMargin.Value
+        disableVista3D = Not cbVistaEffect.Checked
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes the Proxy server tab back into xmlSettings, the mirror of its load code.
+    ''' </summary>
+    Public Function UpdateProxySettings() As Boolean
+        If blnFormClosing Then Return True
+        Dim xmlProxy As XmlNode = xmlSettings.DocumentElement.SelectSingleNode("Proxy")
+        xmlProxy.SelectSingleNode("Address").InnerText = txtProxyAddress.Text
+        xmlProxy.SelectSingleNode("Port").InnerText = txtProxyPort.Text
+        xmlProxy.SelectSingleNode("ByPassLocal").InnerText = IIf(cbByPassProxy.Checked, "1", "0")
+        xmlProxy.SelectSingleNode("Use").InnerText = IIf(rbUseIE.Checked, "1", IIf(rbNoProxy.Checked, "2", "3"))
+        xmlProxy.SelectSingleNode("ProxyAuthentication").InnerText = IIf(rbNoAuth.Checked, "1", IIf(rbWindowsAuth.Checked, "2", "3"))
+        If rbUseProvided.Checked Then
+            SettingNode(xmlProxy, "ProxyId").InnerText = txtProxyUserId.Text
+            SettingNode(xmlProxy, "ProxyPassword").InnerText = txtProxyPassword.Text
+        End If
+        Return EncryptPasswords()
+    End Function
+
+    ''' <summary>
+    ''' Keeps an encrypted copy beside each clear channel and proxy password, with the key that
+    ''' EncryptionOption names, where frmNotify and frmPasswordEntry decrypt them at start.
+    ''' </summary>
+    Private Function EncryptPasswords() As Boolean
+        Dim strResponse As String = ""
+        Dim strKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
+        With xmlSettings.DocumentElement
+            If .SelectSingleNode("EncryptionOption").InnerText = "1" Then Return True
+            If .SelectSingleNode("EncryptionOption").InnerText = "3" Then strKey = .SelectSingleNode("EncryptionPassword").InnerText
+            For Each nodPassword As XmlNode In .SelectNodes("Channels/Channel/Password | Proxy/ProxyPassword")
+                If Not Encrypt(nodPassword.InnerText, strResponse, strKey) Then
+                    MessageBox.Show("Problem encrypting the password.  Problem is: " & strResponse, _
+                    "Encryption problem", MessageBoxButtons.OK)
+                    Return False
+                End If
+                SettingNode(nodPassword.ParentNode, "Encrypted" & nodPassword.Name).InnerText = strResponse
+            Next
+        End With
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Returns the named child, adding it first where it is missing.
+    ''' </summary>
+    Private Function SettingNode(ByVal xmlParent As XmlNode, ByVal sName As String) As XmlNode
+        If xmlParent.SelectSingleNode(sName) Is Nothing Then xmlParent.AppendChild(xmlSettings.CreateElement(sName))
+        Return xmlParent.SelectSingleNode(sName)
+    End Function
+
+    ''' <summary>
+    ''' Flags that are on when their element is there, whatever its text, as the load code reads them.
+    ''' </summary>
+    Private Sub SetFlagNode(ByVal xmlParent As XmlNode, ByVal sName As String, ByVal blnOn As Boolean)
+        If blnOn Then
+            SettingNode(xmlParent, sName)
+        ElseIf Not xmlParent.SelectSingleNode(sName) Is Nothing Then
+            xmlParent.RemoveChild(xmlParent.SelectSingleNode(sName))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes one font and colour group as the load code reads it. The main window has no window
+    ''' colour or opacity.
+    ''' </summary>
+    Private Sub SaveStyle(ByVal sGroup As String, ByVal sTextColour As String, ByVal sFont As String, ByVal sinSize As Single, ByVal blnBold As Boolean, ByVal blnItalic As Boolean, Optional ByVal sWindowColour As String = "", Optional ByVal decOpacity As Decimal = 0)
+        With xmlSettings.DocumentElement.SelectSingleNode(sGroup)
+            .SelectSingleNode("TextColour").InnerText = sTextColour
+            .SelectSingleNode("Font").InnerText = sFont
+            ' Str keeps the decimal point that Val reads back.
+            .SelectSingleNode("FontSize").InnerText = Str(sinSize).Trim
+            .SelectSingleNode("FontBold").InnerText = IIf(blnBold, "1", "0")
+            .SelectSingleNode("FontItalic").InnerText = IIf(blnItalic, "1", "0")
+            If sWindowColour <> "" Then
+                .SelectSingleNode("WindowColour").InnerText = sWindowColour
+                .SelectSingleNode("Opacity").InnerText = CStr(decOpacity)
+            End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' 1 top left, 2 top right, 3 bottom left and 4 bottom right, as AlertPosition holds it.
+    ''' </summary>
+    Private Function ChosenPosition() As Integer
+        If rbTopLeft.Checked Then Return 1
+        If rbTopRight.Checked Then Return 2
+        If rbBottomLeft.Checked Then Return 3
+        Return 4
+    End Function
+
+    ''' <summary>
+    ''' The font buttons: the FontDialog starts at the font the tab shows on the button.
+    ''' </summary>
+    Private Sub PickFont(ByVal btnFont As Button, ByRef sFont As String, ByRef sinSize As Single, ByRef blnBold As Boolean, ByRef blnItalic As Boolean)
+        FontDialog.Font = btnFont.Font
+        If FontDialog.ShowDialog() = DialogResult.OK Then
+            sFont = FontDialog.Font.Name
+            sinSize = FontDialog.Font.SizeInPoints
+            blnBold = FontDialog.Font.Bold
+            blnItalic = FontDialog.Font.Italic
+            btnFont.Font = New Font(FontDialog.Font.FontFamily, sinSize, FontDialog.Font.Style And (FontStyle.Bold Or FontStyle.Italic), GraphicsUnit.Point)
+        End If
+    End Sub
+
+    Private Sub btnMainFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMainFont.Click
+        PickFont(btnMainFont, sMainFont, sinMainFontSize, blnMainFontBold, blnMainFontItalic)
+    End Sub
+
+    Private Sub btnNormFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNormFont.Click
+        PickFont(btnNormFont, sNormFont, sinNormFontSize, blnNormFontBold, blnNormFontItalic)
+    End Sub
+
+    Private Sub btnFlashFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFlashFont.Click
+        PickFont(btnFlashFont, sFlashFont, sinFlashFontSize, blnFlashFontBold, blnFlashFontItalic)
+    End Sub
+
+    Private Sub btnDownloadFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDownloadFont.Click
+        PickFont(btnDownloadFont, sDownloadFont, sinDownloadFontSize, blnDownloadFontBold, blnDownloadFontItalic)
+    End Sub
+
+    ''' <summary>
+    ''' The colour buttons, as btnNormWinCol_Click: the choice is kept as an "&amp;H" hex string and
+    ''' shown on the sample panel.
+    ''' </summary>
+    Private Sub PickColour(ByRef sColour As String, ByVal pnlSample As Panel)
+        Dim dlgColour As New ColorDialog()
+        dlgColour.AllowFullOpen = True
+        dlgColour.ShowHelp = True
+        dlgColour.Color = Color.FromArgb(CInt(sColour))
+        If dlgColour.ShowDialog = DialogResult.OK Then
+            sColour = "&H" & RemoveAChannel(Hex(dlgColour.Color.ToArgb))
+            pnlSample.BackColor = Color.FromArgb(CInt(sColour) + &HFF000000)
+        End If
+        dlgColour.Dispose()
+    End Sub
+
+    Private Sub btnMainFontCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMainFontCol.Click
+        PickColour(sMainTextColour, pnlMainFontCol)
+    End Sub
+
+    Private Sub btnNormFontCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNormFontCol.Click
+        PickColour(sNormTextColour, pnlNormFontCol)
+    End Sub
+
+    Private Sub btnFlashFontCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFlashFontCol.Click
+        PickColour(sFlashTextColour, pnlFlashFontCol)
+    End Sub
+
+    Private Sub btnFlashWinCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFlashWinCol.Click
+        PickColour(sFlashWindowColour, pnlFlashWinCol)
+    End Sub
+
+    Private Sub btnDownloadFontCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDownloadFontCol.Click
+        PickColour(sDownloadTextColour, pnlDownloadFontCol)
+    End Sub
+
+    ''' <summary>
+    ''' The Test buttons preview one alert style through frmTestForm, as frmVistaUpgrade does, with
+    ''' the tab's position, margin and 3D choice.
+    ''' </summary>
+    Private Sub ShowTest(ByVal sText As String, ByVal sWindowColour As String, ByVal sTextColour As String, ByVal sFont As String, ByVal sinSize As Single, ByVal blnBold As Boolean, ByVal blnItalic As Boolean, ByVal decOpacity As Decimal)
+        testForm = New frmTestForm
+        testVista3DDisabled = Not cbVistaEffect.Checked
+        testAlertPosition = ChosenPosition()
+        testAlertMargin = nupdAlertMargin.Value
+        testFont = sFont
+        testFontSize = sinSize
+        testForm.Opacity = decOpacity / 100
+        testFontBold = blnBold
+        testFontItalic = blnItalic
+        testTextColour = sTextColour
+        testWindowColour = sWindowColour
+        testText = sText
+        testForm.ShowDialog()
+        testForm.Dispose()
+    End Sub
+
+    Private Sub btnNormTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNormTest.Click
+        ShowTest("This is how a 'normal' alert will appear", sNormWindowColour, sNormTextColour, sNormFont, sinNormFontSize, blnNormFontBold, blnNormFontItalic, nupdNormOpacity.Value)
+    End Sub
+
+    Private Sub btnFlashTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFlashTest.Click
+        ShowTest("This is how a newsflash will appear", sFlashWindowColour, sFlashTextColour, sFlashFont, sinFlashFontSize, blnFlashFontBold, blnFlashFontItalic, nupdFlashOpacity.Value)
+    End Sub
+
+    Private Sub btnDownloadTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDownloadTest.Click
+        ShowTest("This is how a download alert will appear", sDownloadWindowColour, sDownloadTextColour, sDownloadFont, sinDownloadFontSize, blnDownloadFontBold, blnDownloadFontItalic, nupdDownloadOpacity.Value)
+    End Sub
+
+    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click, btnHelp2.Click, btnHelp3.Click, btnHelp4.Click, btnHelp5.Click
+        ' Each tab sets its own topic as it loads.
+        Help.ShowHelp(Me, Path.Combine(Application.StartupPath, "RSSAggregator.chm"), HelpProvider.GetHelpKeyword(Me))
+    End Sub
+
+    Private Sub btnDirBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDirBrowse.Click
+        dlgDownloadDir.SelectedPath = txtDownloadDir.Text
+        If dlgDownloadDir.ShowDialog() = DialogResult.OK Then txtDownloadDir.Text = dlgDownloadDir.SelectedPath
+    End Sub
+
+    Private Sub btnSelectSound_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSelectSound.Click
+        OpenFileDialog.FileName = capSoundFile.Text
+        OpenFileDialog.Filter = "Sound files (*.wav)|*.wav"
+        If OpenFileDialog.ShowDialog() = DialogResult.OK Then capSoundFile.Text = OpenFileDialog.FileName
+    End Sub
+
+    Private Sub capSoundFile_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles capSoundFile.LinkClicked
+        AlertBeep(capSoundFile.Text)
+    End Sub
+
+    Private Sub rbExternalEncryption_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbExternalEncryption.CheckedChanged
+        capEncryptionPassword.Enabled = rbExternalEncryption.Checked
+        txtEncryptionPassword.Enabled = rbExternalEncryption.Checked
+        txtEncryptionPassword2.Enabled = rbExternalEncryption.Checked
+    End Sub
+
+    Private Sub rbSelect_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbSelect.CheckedChanged
+        capSoundFile.Visible = rbSelect.Checked
+        btnSelectSound.Visible = rbSelect.Checked
+    End Sub
+
+    Private Sub rbDownloadNone_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbDownloadNone.CheckedChanged
+        ' Ignoring enclosures drops DownloadControl, so the settings it holds are closed.
+        For Each ctlDownload As Control In GroupBox8.Controls
+            If Not TypeOf ctlDownload Is RadioButton Then ctlDownload.Enabled = Not rbDownloadNone.Checked
+        Next
+    End Sub
+
+    Private Sub rbProxy_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbNoProxy.CheckedChanged, rbUseIE.CheckedChanged, rbUseSettings.CheckedChanged, rbNoAuth.CheckedChanged
+        ' SetProxy reads the address, port, by-pass and authentication only for these settings, and
+        ' the id and password only where authentication is needed.
+        capProxyAddress.Enabled = rbUseSettings.Checked
+        txtProxyAddress.Enabled = rbUseSettings.Checked
+        capProxyPort.Enabled = rbUseSettings.Checked
+        txtProxyPort.Enabled = rbUseSettings.Checked
+        cbByPassProxy.Enabled = rbUseSettings.Checked
+        grpProxyAuth.Enabled = rbUseSettings.Checked
+        capProxyUserId.Enabled = Not rbNoAuth.Checked
+        txtProxyUserId.Enabled = Not rbNoAuth.Checked
+        capProxyPassword.Enabled = Not rbNoAuth.Checked
+        txtProxyPassword.Enabled = Not rbNoAuth.Checked
     End Sub
 End Class
