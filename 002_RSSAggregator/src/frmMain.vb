@@ -146,6 +146,11 @@ Partial Public Class frmMain
     ''' </summary>
     Private Const _MCW_EW As Integer = &H8001F
     Private Const _EM_INVALID As Integer = &H10
+    ''' <summary>
+    ''' Virtual-key codes of the mouse's back (X1) and forward (X2) buttons.
+    ''' </summary>
+    Private Const VK_XBUTTON1 As Integer = 5
+    Private Const VK_XBUTTON2 As Integer = 6
 #End Region
 
     <DllImport("User32.dll", EntryPoint:="SetWindowsHookEx", CharSet:=CharSet.Auto, CallingConvention:=CallingConvention.StdCall)> _

@@ -27,6 +27,16 @@ Public Structure MouseHookStruct
     Dim dwExtraInfo As Integer
 End Structure
 
+''' <summary>
+''' The corner of the working area where alerts appear, as AlertPosition holds it.
+''' </summary>
+Public Enum xPosition
+    TopLeft = 1
+    TopRight = 2
+    BottomLeft = 3
+    BottomRight = 4
+End Enum
+
 Public Structure ChannelItem
     Dim GUID As String
     Dim Title As String
