@@ -476,7 +476,7 @@ Partial Public Class frmSettings
     End Sub
 
     Private Sub frmSettings_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
-        ' Saving happens on Closed, so it runs on every close path, including both Cancel buttons.
+        ' Saving happens on Closed, so it runs on every close path, including the Cancel buttons.
         SaveSettings()
     End Sub
 
@@ -869,8 +869,8 @@ Partial Public Class frmSettings
     End Sub
 
     Private Sub rbProxy_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbNoProxy.CheckedChanged, rbUseIE.CheckedChanged, rbUseSettings.CheckedChanged, rbNoAuth.CheckedChanged
-        ' SetProxy reads the address, port, by-pass and authentication only for these settings, and
-        ' the id and password only where authentication is needed.
+        ' SetProxy reads the address, port, by-pass and authentication only for the settings on the
+        ' right (Use 3), and the id and password only where authentication is needed.
         capProxyAddress.Enabled = rbUseSettings.Checked
         txtProxyAddress.Enabled = rbUseSettings.Checked
         capProxyPort.Enabled = rbUseSettings.Checked
