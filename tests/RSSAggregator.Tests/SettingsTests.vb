@@ -1,9 +1,7 @@
-Imports System.ComponentModel
-Imports System.Net
 Imports RSSAggregator
 
 ' The settings dialog works on the program's global xmlSettings, so these tests run one at a time.
-<Collection("RSSAggregator globals")>
+<Collection("Aggregator")>
 Public Class SettingsTests
 
     ' A copy of the shipped Settings.rssa in a temp folder, as the program's start loads it, with two
@@ -220,11 +218,11 @@ Public Class SettingsTests
         ' A local feed; the channel needs the proxy (UseProxy 0), which SetProxy then selects for
         ' the whole process.
         Dim port As Integer = FreePort()
-        Dim listener As New HttpListener()
+        Dim listener As New Net.HttpListener()
         listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
         listener.Start()
         listener.BeginGetContext(Sub(ar)
-                                     Dim ctx As HttpListenerContext = listener.EndGetContext(ar)
+                                     Dim ctx As Net.HttpListenerContext = listener.EndGetContext(ar)
                                      Dim body As Byte() = Text.Encoding.UTF8.GetBytes("<rss version=""2.0""><channel><title>Local feed</title><link>http://127.0.0.1/</link></channel></rss>")
                                      ctx.Response.OutputStream.Write(body, 0, body.Length)
                                      ctx.Response.Close()
@@ -234,23 +232,23 @@ Public Class SettingsTests
         xmlSettings.DocumentElement.SelectSingleNode("Proxy/Use").InnerText = "3"
         xmlSettings.DocumentElement.SelectSingleNode("Proxy/Address").InnerText = "http://127.0.0.1"
         xmlSettings.DocumentElement.SelectSingleNode("Proxy/Port").InnerText = CStr(FreePort())
-        WebRequest.DefaultWebProxy = Nothing
+        Net.WebRequest.DefaultWebProxy = Nothing
         Try
             f.txtRSSSource.Text = "http://127.0.0.1:" & port & "/feed.xml"
             Assert.True(f.UpdateChannelSettings())
             Assert.Equal("Local feed", Setting("Channels/Channel/@Title"))
-            Assert.IsType(Of WebProxy)(WebRequest.DefaultWebProxy)
+            Assert.IsType(Of Net.WebProxy)(Net.WebRequest.DefaultWebProxy)
         Finally
-            WebRequest.DefaultWebProxy = Nothing
+            Net.WebRequest.DefaultWebProxy = Nothing
             listener.Close()
             f.Close()
         End Try
     End Sub
 
     Private Shared Function FreePort() As Integer
-        Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         probe.Start()
-        FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
+        FreePort = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
         probe.Stop()
     End Function
 
