@@ -294,7 +294,7 @@ Public Class Main
     Private Sub btnAdd2Agg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd2Agg.Click
 
         Dim childNode As XmlNode
-        For Each childNode In xmlAggregatorList.DocumentElement.ChildNodes
+        For Each childNode In xmlAggregatorList.SelectNodes("/*/*")
             If childNode.SelectSingleNode("name").InnerText = cbAggList.Text Then
                 Try
                     System.Diagnostics.Process.Start(childNode.SelectSingleNode("action").InnerText.Replace("&1", txtFeedAddress.Text))

@@ -233,6 +233,9 @@ Module Module1
                 If subKey.GetValue("Extension") Is Nothing OrElse CStr(subKey.GetValue("Extension")) <> ".rss" Then
                     If CheckChange(AlreadyChecked) Then
                         subKey.SetValue("Extension", ".rss")
+                    Else
+                        Application.Exit()
+                        Exit Sub
                     End If
                 End If
                 '*********************************************************************************
@@ -248,6 +251,9 @@ Module Module1
                 If subKey.GetValue("Extension") Is Nothing OrElse CStr(subKey.GetValue("Extension")) <> ".rss" Then
                     If CheckChange(AlreadyChecked) Then
                         subKey.SetValue("Extension", ".rss")
+                    Else
+                        Application.Exit()
+                        Exit Sub
                     End If
                 End If
                 '*********************************************************************************
@@ -607,7 +613,7 @@ Module Module1
                 Dim nameSpaceManager As XmlNamespaceManager
                 nameSpaceManager = New XmlNamespaceManager(xmlFile.NameTable)
                 nameSpaceManager.AddNamespace("atom", "http://purl.org/atom/ns#")
-                nameSpaceManager.AddNamespace("atom1", "http://purl.org/atom/ns#")
+                nameSpaceManager.AddNamespace("atom1", "http://www.w3.org/2005/Atom")
                 'Favor an 'alternate' link for the Home page            
                 If Not xmlFile.DocumentElement.SelectSingleNode("atom:link[@rel='alternate']", nameSpaceManager) Is Nothing Then
                     If Not xmlFile.DocumentElement.SelectSingleNode("atom:link[@rel='alternate']", nameSpaceManager).Attributes("href") Is Nothing Then
@@ -654,9 +660,9 @@ Module Module1
                 If feedType = "ATOM" Then
                     If link.Replace(" ", "").Replace("""", "").Replace("'", "").ToLower.IndexOf("application/atom+xml") <> -1 _
                     OrElse link.Replace(" ", "").Replace("""", "").ToLower.IndexOf("application/x.atom+xml") <> -1 Then
-                        If GETURLFromLink(link, typeInfo.ResponseUri.Host, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
+                        If GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
                             ReDim Preserve headURLs(elementIndex)
-                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, typeInfo.ResponseUri.Host, feedURL))
+                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL))
                             elementIndex += 1
                         End If
                     End If
@@ -664,9 +670,9 @@ Module Module1
                     If link.Replace(" ", "").Replace("""", "").Replace("'", "").ToLower.IndexOf("application/rss+xml") <> -1 _
                     OrElse link.Replace(" ", "").Replace("""", "").ToLower.IndexOf("application/rdf+xml") <> -1 _
                     OrElse link.Replace(" ", "").Replace("""", "").ToLower.IndexOf("text/xml") <> -1 Then
-                        If GETURLFromLink(link, typeInfo.ResponseUri.Host, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
+                        If GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
                             ReDim Preserve headURLs(elementIndex)
-                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, typeInfo.ResponseUri.Host, feedURL))
+                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL))
                             elementIndex += 1
                         End If
                     End If
@@ -724,9 +730,10 @@ Module Module1
                 Else
                     nameSpaceManager = New XmlNamespaceManager(pageXMLFeed.NameTable)
                     nameSpaceManager.AddNamespace("atom", "http://purl.org/atom/ns#")
-                    If Not pageXMLFeed.SelectSingleNode("atom:feed", nameSpaceManager) Is Nothing Then
-                        If Not pageXMLFeed.DocumentElement.SelectSingleNode("atom:title", nameSpaceManager) Is Nothing Then
-                            feedHomePageAddress = pageXMLFeed.DocumentElement.SelectSingleNode("atom:title", nameSpaceManager).InnerText
+                    nameSpaceManager.AddNamespace("atom1", "http://www.w3.org/2005/Atom")
+                    If Not pageXMLFeed.SelectSingleNode("atom:feed|atom1:feed", nameSpaceManager) Is Nothing Then
+                        If Not pageXMLFeed.DocumentElement.SelectSingleNode("atom:title|atom1:title", nameSpaceManager) Is Nothing Then
+                            feedHomePageAddress = pageXMLFeed.DocumentElement.SelectSingleNode("atom:title|atom1:title", nameSpaceManager).InnerText
                         End If
                     Else
                         Continue For
