@@ -698,6 +698,30 @@ Partial Public Class Main
         Return (True)
     End Function
 
+    '### Check that the current channel can be abandoned (New, Open, Exit)
+    '######################################################################
+    Private Function SaveOK() As Boolean
+        '### If there are unsaved changes, ask the user if we should abandon them or not
+        If blnChannelDirty OrElse blnChannelScreenDirty OrElse blnItemScreenDirty Then
+            If MessageBox.Show("The current channel has changes that have not been saved." & vbNewLine & "Do you want to abandon them?", "Changes not saved", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then Return (False)
+        End If
+
+        Return (True)
+    End Function
+
+    '### Empty the tree and the channel and item fields
+    '##################################################
+    Private Sub ResetDisplay()
+        treeView.Nodes.Clear()
+        BlankChannelFields()
+        BlankItemFields()
+        TabControl.SelectedTab = TabControl.TabPages(0)
+
+        blnChannelScreenDirty = False
+        blnItemScreenDirty = False
+        blnChannelDirty = False
+    End Sub
+
 #End Region
 
 #Region "Functions to help treeview clicks"
