@@ -20,7 +20,7 @@ Public Class About
     End Sub
 
     Private Sub About_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        capRSSAVersion.Text = "RSS Aggregator version " & versionNumber
+        capRSSAVersion.Text = "RSS Channel Builder version " & versionNumber
         ' Relocate About so that it appears just inside top right of main form
         Me.Top = MainForm.Top
         ' Aligns the right edges of both forms. E.g. a main form at Left 100 with Width 600 and an

@@ -311,7 +311,7 @@ Partial Public Class Main
                     newElem = xmlDocument.CreateElement("height")
                     node2.AppendChild(newElem)
                 End If
-                xmlDocument.SelectSingleNode("rss/channel/image/height").InnerText = String.Format(txtImgHeight.Text.Trim, "#0")
+                xmlDocument.SelectSingleNode("rss/channel/image/height").InnerText = String.Format("{0:#0}", CDbl(txtImgHeight.Text.Trim))
             End If
             ' add <width>
             If txtImgWidth.Text.Trim = "" Then
@@ -324,7 +324,7 @@ Partial Public Class Main
                     newElem = xmlDocument.CreateElement("width")
                     node2.AppendChild(newElem)
                 End If
-                xmlDocument.SelectSingleNode("rss/channel/image/width").InnerText = String.Format(txtImgWidth.Text.Trim, "#0")
+                xmlDocument.SelectSingleNode("rss/channel/image/width").InnerText = String.Format("{0:#0}", CDbl(txtImgWidth.Text.Trim))
             End If
             node2 = Nothing
         End If
@@ -531,7 +531,7 @@ rb20.CheckedChanged
         End If
     End Sub
 
-    Private Sub Item_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtItemLink.TextChanged, txtItemTitle.TextChanged, txtItemDescription.TextChanged
+    Private Sub Item_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtItemLink.TextChanged, txtItemTitle.TextChanged, txtItemDescription.TextChanged, txtItemGUID.TextChanged, txtItemUpdated.TextChanged
         If blnLoadingChannelData = False Then
             blnItemScreenDirty = True
         End If
@@ -568,6 +568,15 @@ rb20.CheckedChanged
 
     Private Sub mnuSaveAs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSaveAs.Click
         SaveDocument(True)
+    End Sub
+
+    ' The Now buttons give the date in the form LoadItemDetail shows it
+    Private Sub btnChNow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChNow.Click
+        txtChUpdated.Text = Now.ToUniversalTime.ToString("r")
+    End Sub
+
+    Private Sub btnItemNow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnItemNow.Click
+        txtItemUpdated.Text = Now.ToUniversalTime.ToString("r")
     End Sub
 
 #End Region

@@ -69,6 +69,120 @@ Partial Public Class Main
             MessageBox.Show("Problem saving the channel..." & vbNewLine & expError.Message & "Your data has NOT been saved.", "Save problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End Try
+
+        'Put it at the top of the recent file list
+        AddRecentFile(strCurrentFileName)
+    End Sub
+
+#End Region
+
+#Region "Open document"
+
+    'Load a file into the screen
+    '===========================
+    Private Sub OpenDocument(ByVal FileName As String)
+        Dim xmlNewDocument As New XmlDocument
+        Dim xmlItem As XmlNode
+        Dim strVersion As String
+        Dim strLanguage As String
+        Dim i As Integer
+
+        Try
+            xmlNewDocument.Load(FileName)
+        Catch expError As Exception
+            MessageBox.Show("Problem opening the file..." & vbNewLine & expError.Message, "Open problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End Try
+
+        'Only RSS can be edited here (validation rewrites rss/@version)
+        If xmlNewDocument.SelectSingleNode("rss/channel") Is Nothing OrElse xmlNewDocument.SelectSingleNode("rss/@version") Is Nothing Then
+            MessageBox.Show("The file " & FileName & " is not an RSS file.", "Not RSS", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End If
+
+        ResetDisplay()
+        xmlDocument = xmlNewDocument
+        EnableChannelFields()
+
+        'Fill the channel fields without counting them as edits
+        blnLoadingChannelData = True
+        strVersion = xmlDocument.SelectSingleNode("rss/@version").Value.Trim
+        If strVersion = "0.91" Then
+            rb91.Checked = True
+        ElseIf strVersion = "0.92" Then
+            rb92.Checked = True
+        Else
+            rb20.Checked = True
+        End If
+        txtChTitle.Text = ChannelText("title")
+        txtChLink.Text = ChannelText("link")
+        txtChDescription.Text = ChannelText("description")
+        txtChCopyright.Text = ChannelText("copyright")
+        txtChUpdated.Text = ChannelText("lastBuildDate")
+        txtImgURL.Text = ChannelText("image/url")
+        txtImgTitle.Text = ChannelText("image/title")
+        txtImgLink.Text = ChannelText("image/link")
+        txtImgWidth.Text = ChannelText("image/width")
+        txtImgHeight.Text = ChannelText("image/height")
+
+        'Select the language entry whose code (after the colon) matches; an unlisted code is added
+        cbChLanguage.SelectedIndex = 0
+        strLanguage = ChannelText("language")
+        If strLanguage <> "" Then
+            For i = 1 To cbChLanguage.Items.Count - 1
+                If String.Compare(cbChLanguage.Items(i).ToString.Substring(cbChLanguage.Items(i).ToString.IndexOf(":") + 1).Trim, strLanguage, True) = 0 Then
+                    cbChLanguage.SelectedIndex = i
+                    Exit For
+                End If
+            Next
+            If cbChLanguage.SelectedIndex = 0 Then cbChLanguage.SelectedIndex = cbChLanguage.Items.Add(strLanguage)
+        End If
+
+        'One tree node per item, titled as ItemUpdate titles them
+        For Each xmlItem In xmlDocument.SelectNodes("rss/channel/item")
+            If xmlItem.SelectSingleNode("title") IsNot Nothing AndAlso xmlItem.SelectSingleNode("title").InnerText.Trim <> "" Then
+                treeView.Nodes.Add(xmlItem.SelectSingleNode("title").InnerText.Trim)
+            ElseIf xmlItem.SelectSingleNode("description") IsNot Nothing Then
+                treeView.Nodes.Add(xmlItem.SelectSingleNode("description").InnerText.Trim)
+            Else
+                treeView.Nodes.Add("")
+            End If
+        Next xmlItem
+        blnLoadingChannelData = False
+
+        strCurrentFileName = FileName
+        Me.Text = "RSS Channel Builder - " & strCurrentFileName
+        AddRecentFile(strCurrentFileName)
+        blnChannelScreenDirty = False
+        blnChannelDirty = False
+
+        'Show the first item
+        If treeView.GetNodeCount(False) > 0 Then
+            treeView.SelectedNode = treeView.Nodes(0)
+            ShowItem(treeView.Nodes(0))
+        End If
+    End Sub
+
+    'The trimmed text of a channel element, or "" when it is missing
+    Private Function ChannelText(ByVal ElementPath As String) As String
+        If xmlDocument.SelectSingleNode("rss/channel/" & ElementPath) Is Nothing Then Return ""
+        Return xmlDocument.SelectSingleNode("rss/channel/" & ElementPath).InnerText.Trim
+    End Function
+
+    'Put a file at the top of the recent file list (mnuFile1..5, kept in the registry on closing)
+    Private Sub AddRecentFile(ByVal FileName As String)
+        Dim mnuFiles() As MenuItem = {mnuFile1, mnuFile2, mnuFile3, mnuFile4, mnuFile5}
+        Dim colFiles As New List(Of String)
+        Dim i As Integer
+
+        colFiles.Add(FileName)
+        For i = 0 To 4
+            If mnuFiles(i).Visible AndAlso String.Compare(mnuFiles(i).Text, FileName, True) <> 0 Then colFiles.Add(mnuFiles(i).Text)
+        Next
+        For i = 0 To 4
+            mnuFiles(i).Visible = i < colFiles.Count
+            If mnuFiles(i).Visible Then mnuFiles(i).Text = colFiles(i)
+        Next
     End Sub
 
 #End Region
@@ -396,12 +510,12 @@ Partial Public Class Main
             ' Only values IsNumeric accepts are put in the tag. Other sizes are left out of the
             ' preview without a message.
             If IsNumeric(txtImgHeight.Text.Trim) Then
-                sswStreamWriter.Write("Height=" + String.Format(txtImgHeight.Text.Trim, "#0") + " ")
+                sswStreamWriter.Write("Height=" + String.Format("{0:#0}", CDbl(txtImgHeight.Text.Trim)) + " ")
             End If
         End If
         If txtImgWidth.Text.Trim <> "" Then
             If IsNumeric(txtImgWidth.Text.Trim) Then
-                sswStreamWriter.Write("Width=" + String.Format(txtImgWidth.Text.Trim, "#0") + " ")
+                sswStreamWriter.Write("Width=" + String.Format("{0:#0}", CDbl(txtImgWidth.Text.Trim)) + " ")
             End If
         End If
         sswStreamWriter.Write("Alt=""" + txtImgTitle.Text.Trim + """ Border=0>")
@@ -499,6 +613,36 @@ Partial Public Class Main
 
         '### Turn on the timer
         Timer.Enabled = True
+    End Sub
+
+    Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        '### Give the user the chance to keep unsaved work
+        If Not SaveOK() Then
+            e.Cancel = True
+            Exit Sub
+        End If
+
+        '### Put the registry values back where Main_Load reads them
+        Try
+            Dim regKey As RegistryKey
+            Dim mnuFiles() As MenuItem = {mnuFile1, mnuFile2, mnuFile3, mnuFile4, mnuFile5}
+
+            regKey = Registry.LocalMachine.CreateSubKey("Software\WELTENOR")
+            regKey.SetValue("BuildFormWidth", Me.Width)
+            regKey.SetValue("BuildFormHeight", Me.Height)
+            regKey.SetValue("BuildFormTop", Me.Top)
+            regKey.SetValue("BuildFormLeft", Me.Left)
+            regKey.SetValue("BuildFormSplitterLeft", treeView.Width)
+            For i As Integer = 0 To 4
+                If mnuFiles(i).Visible Then
+                    regKey.SetValue("BuildFile" & (i + 1), mnuFiles(i).Text)
+                Else
+                    regKey.SetValue("BuildFile" & (i + 1), "")
+                End If
+            Next
+            regKey.Close()
+        Catch expError As Exception
+        End Try
     End Sub
 
 #Region "Item management functions"
@@ -714,6 +858,8 @@ Partial Public Class Main
     Private Sub ResetDisplay()
         treeView.Nodes.Clear()
         BlankChannelFields()
+        ' A drop-down list keeps its selection when its text is blanked
+        cbChLanguage.SelectedIndex = -1
         BlankItemFields()
         TabControl.SelectedTab = TabControl.TabPages(0)
 
@@ -863,6 +1009,23 @@ Partial Public Class Main
         ' A form shown with ShowDialog is hidden, not disposed, when closed, so it is disposed
         ' here.
         fmAbout.Dispose()
+    End Sub
+
+    Private Sub mnuOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOpen.Click
+        If Not SaveOK() Then Exit Sub
+        OpenFileDialog.FileName = ""
+        If OpenFileDialog.ShowDialog() <> DialogResult.OK Then Exit Sub
+        OpenDocument(OpenFileDialog.FileName)
+    End Sub
+
+    Private Sub mnuFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile1.Click, mnuFile2.Click, mnuFile3.Click, mnuFile4.Click, mnuFile5.Click
+        ' Each recent file item is captioned with its file name
+        If SaveOK() Then OpenDocument(CType(sender, MenuItem).Text)
+    End Sub
+
+    Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuExit.Click
+        ' Main_Closing asks about unsaved work and saves the window's place
+        Me.Close()
     End Sub
 
 #End Region
