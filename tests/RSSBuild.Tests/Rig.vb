@@ -7,7 +7,9 @@ Module Rig
 
     ' Under Mono MONO_REGISTRY_PATH holds Registry.LocalMachine; it must be set before the first use.
     Private Function MakeDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "RSSBuildTests" & Guid.NewGuid().ToString("N"))
+        ' One folder, emptied at each run (the test host may end before any clean-up at exit)
+        Dim d As String = Path.Combine(Path.GetTempPath(), "RSSBuild.Tests")
+        If Directory.Exists(d) Then Directory.Delete(d, True)
         Directory.CreateDirectory(d)
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(d, "registry"))
         Module1.workFileDirectory = d
