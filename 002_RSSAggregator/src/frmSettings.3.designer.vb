@@ -150,6 +150,7 @@ Partial Public Class frmSettings
         Me.btnMoveUp = New System.Windows.Forms.Button()
         Me.ProxyServer = New System.Windows.Forms.TabPage()
         Me.pnlProxy = New System.Windows.Forms.Panel()
+        Me.pnlSequence = New System.Windows.Forms.Panel()
         Me.btnHelp5 = New System.Windows.Forms.Button()
         Me.btnCancel3 = New System.Windows.Forms.Button()
         Me.btnSaveExit3 = New System.Windows.Forms.Button()
@@ -1641,11 +1642,14 @@ Partial Public Class frmSettings
         'ChannelSequence
         '
         Me.ChannelSequence.BackColor = System.Drawing.Color.FromArgb(CType(CType(216, Byte), Integer), CType(CType(228, Byte), Integer), CType(CType(248, Byte), Integer))
-        Me.ChannelSequence.Controls.Add(Me.btnHelp4)
-        Me.ChannelSequence.Controls.Add(Me.ChannelList2)
-        Me.ChannelSequence.Controls.Add(Me.btnDone)
-        Me.ChannelSequence.Controls.Add(Me.btnMoveDown)
-        Me.ChannelSequence.Controls.Add(Me.btnMoveUp)
+        Me.ChannelSequence.Controls.Add(Me.pnlSequence)
+        Me.pnlSequence.Controls.Add(Me.btnHelp4)
+        Me.pnlSequence.Controls.Add(Me.ChannelList2)
+        Me.pnlSequence.Controls.Add(Me.btnDone)
+        Me.pnlSequence.Controls.Add(Me.btnMoveDown)
+        Me.pnlSequence.Controls.Add(Me.btnMoveUp)
+        Me.pnlSequence.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlSequence.Size = New System.Drawing.Size(640, 504)
         Me.ChannelSequence.Location = New System.Drawing.Point(4, 22)
         Me.ChannelSequence.Name = "ChannelSequence"
         Me.ChannelSequence.Size = New System.Drawing.Size(640, 504)

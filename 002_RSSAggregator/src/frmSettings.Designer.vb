@@ -9,6 +9,7 @@ Partial Class frmSettings
     Friend WithEvents pnlFlashWinCol As System.Windows.Forms.Panel
     Friend WithEvents pnlAlert As System.Windows.Forms.Panel
     Friend WithEvents pnlGeneral As System.Windows.Forms.Panel
+    Friend WithEvents pnlSequence As System.Windows.Forms.Panel
     Friend WithEvents cbAutoIgnore As System.Windows.Forms.CheckBox
     Friend WithEvents cbAutoTrack As System.Windows.Forms.CheckBox
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
