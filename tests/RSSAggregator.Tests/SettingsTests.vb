@@ -197,6 +197,8 @@ Public Class SettingsTests
     <Fact>
     Public Sub ChannelSequenceMovesAChannelDown()
         Dim f As frmSettings = OpenSettings(3)
+        ' Its buttons stay on the tab when Mono scales the dialog.
+        Assert.True(f.btnMoveDown.Right <= f.ChannelSequence.Width)
         f.btnMoveDown.PerformClick()
         f.btnDone.PerformClick()
         Assert.Equal("Two", Saved.SelectSingleNode("//Channel[1]/@Title").Value)
