@@ -13,6 +13,7 @@ End Class
 ''' </summary>
 Friend Module Aggregator
     Private ReadOnly startFolder As String = Environment.CurrentDirectory
+    Private settingsFolder As String
 
     ''' <summary>
     ''' extraSettings are added to the settings' root. By default the double-running check (the
@@ -21,6 +22,7 @@ Friend Module Aggregator
     Friend Function Start(Optional ByVal extraSettings As String = "<DisableDoubleRunningCheck /><AlreadyAskedAboutVista />") As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(folder)
+        settingsFolder = folder
         Dim settings As New XmlDocument
         settings.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.rssa"))
         Dim extra As XmlDocumentFragment = settings.CreateDocumentFragment()
@@ -32,7 +34,9 @@ Friend Module Aggregator
         Return folder
     End Function
 
-    ''' <summary>Closes the main window and takes the tray icon and timers away.</summary>
+    ''' <summary>
+    ''' Closes the main window, takes the tray icon and timers away and deletes the settings folder.
+    ''' </summary>
     Friend Sub [Stop]()
         If RSSAggregator.mainShowing Then RSSAggregator.mainForm.Close()
         If RSSAggregator.initForm IsNot Nothing Then
@@ -41,6 +45,8 @@ Friend Module Aggregator
             RSSAggregator.initForm.NotifyIcon.Visible = False
         End If
         Environment.CurrentDirectory = startFolder
+        If settingsFolder IsNot Nothing Then Directory.Delete(settingsFolder, True)
+        settingsFolder = Nothing
     End Sub
 
     ''' <summary>
