@@ -36,15 +36,15 @@
 static struct pipe { int used, lfd, cfd; ino_t ino; char path[sizeof(((struct sockaddr_un *)0)->sun_path)]; } pipes[MAX_PIPES];
 static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
 
-/* The socket address for "\\.\pipe\NAME"; 0 when the name doesn't fit. */
-static int pipe_address(const char *name, struct sockaddr_un *sa)
+/* The socket address for "\\.\pipe\NAME"; 0 when the name doesn't fit. A server makes the folder. */
+static int pipe_address(const char *name, struct sockaddr_un *sa, int server)
 {
     const char *dir = getenv("WINAPI_PIPE_DIR"), *base = strrchr(name, '\\');
     if (!dir || !*dir) dir = "/tmp/winapi-pipes";
     base = base ? base + 1 : name;
     memset(sa, 0, sizeof *sa);
     sa->sun_family = AF_UNIX;
-    mkdir(dir, 0700);
+    if (server) mkdir(dir, 0700);
     return snprintf(sa->sun_path, sizeof sa->sun_path, "%s/%s", dir, base) < (int)sizeof sa->sun_path;
 }
 
@@ -68,7 +68,7 @@ int CreateNamedPipeA(const char *name, int openMode, int pipeMode, int maxInstan
     struct sockaddr_un sa;
     struct stat st;
     int fd, i;
-    if (!pipe_address(name, &sa) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return -1;
+    if (!pipe_address(name, &sa, 1) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return -1;
     unlink(sa.sun_path);
     if (bind(fd, (struct sockaddr *)&sa, sizeof sa) < 0 || listen(fd, maxInstances > 0 ? maxInstances : 10) < 0
         || stat(sa.sun_path, &st) < 0) {
@@ -162,7 +162,7 @@ int CallNamedPipeA(const char *name, const unsigned char *in, int inSize, unsign
     int fd, ok;
     if (read) *read = 0;
     if (timeOut == 0) timeOut = 50;
-    if (!pipe_address(name, &sa) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return 0;
+    if (!pipe_address(name, &sa, 0) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return 0;
     while ((ok = connect(fd, (struct sockaddr *)&sa, sizeof sa)) < 0 && errno == EINTR) ;
     if (ok == 0 && send(fd, in, inSize, MSG_NOSIGNAL) >= 0 && wait_fd(fd, POLLIN, timeOut))
         while ((r = recv(fd, out, outSize, 0)) < 0 && errno == EINTR) ;
