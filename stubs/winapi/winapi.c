@@ -5,7 +5,7 @@
  * <dllmap>. Only the called functions are here, with the argument types the callers declare.
  *
  * Named pipes: a pipe "\\.\pipe\NAME" is a Unix domain socket (SOCK_SEQPACKET, so each write is
- * one message) named NAME in one folder, $WINAPI_PIPE_DIR or else /tmp/winapi-pipes.
+ * one message) named NAME in one folder, $WINAPI_PIPE_DIR or else ~/.winapi-pipes.
  * ShowWindow and SetWindowPos act on the Windows Forms window behind the handle through Mono's
  * embedding API (the running mono exports it): Control.FromHandle(hwnd), then Visible or
  * Form.TopMost.
@@ -39,13 +39,15 @@ static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
 /* The socket address for "\\.\pipe\NAME"; 0 when the name doesn't fit. A server makes the folder. */
 static int pipe_address(const char *name, struct sockaddr_un *sa, int server)
 {
-    const char *dir = getenv("WINAPI_PIPE_DIR"), *base = strrchr(name, '\\');
-    if (!dir || !*dir) dir = "/tmp/winapi-pipes";
+    const char *dir = getenv("WINAPI_PIPE_DIR"), *home = getenv("HOME"), *base = strrchr(name, '\\');
+    char folder[sizeof sa->sun_path];
+    if (dir && *dir) snprintf(folder, sizeof folder, "%s", dir);
+    else snprintf(folder, sizeof folder, "%s/.winapi-pipes", home && *home ? home : "/tmp");
     base = base ? base + 1 : name;
     memset(sa, 0, sizeof *sa);
     sa->sun_family = AF_UNIX;
-    if (server) mkdir(dir, 0700);
-    return snprintf(sa->sun_path, sizeof sa->sun_path, "%s/%s", dir, base) < (int)sizeof sa->sun_path;
+    if (server) mkdir(folder, 0700);
+    return snprintf(sa->sun_path, sizeof sa->sun_path, "%s/%s", folder, base) < (int)sizeof sa->sun_path;
 }
 
 static struct pipe *get_pipe(int h)
@@ -54,11 +56,23 @@ static struct pipe *get_pipe(int h)
     return h >= 0 && h < MAX_PIPES && pipes[h].used ? &pipes[h] : NULL;
 }
 
+static long long now_ms(void)
+{
+    struct timespec ts;
+    clock_gettime(CLOCK_MONOTONIC, &ts);
+    return ts.tv_sec * 1000LL + ts.tv_nsec / 1000000;
+}
+
+/* Waits up to ms (-1: no limit) for fd to become ready; signals don't stretch the wait. */
 static int wait_fd(int fd, short events, int ms)
 {
+    long long end = now_ms() + ms;
     struct pollfd p = { fd, events, 0 };
     int r;
-    while ((r = poll(&p, 1, ms)) < 0 && errno == EINTR) ;
+    do {
+        long long left = end - now_ms();
+        r = poll(&p, 1, ms < 0 ? -1 : left > 0 ? (int)left : 0);
+    } while (r < 0 && errno == EINTR);
     return r > 0;
 }
 
@@ -95,8 +109,12 @@ int ConnectNamedPipe(int h, int overlapped)
     int fd;
     if (!p) return 0;
     if (p->cfd >= 0) return 1;
-    while (!wait_fd(p->lfd, POLLIN, 200))
+    for (;;) {
+        struct pollfd pending = { p->lfd, POLLIN, 0 };
+        if (poll(&pending, 1, 200) > 0) break;
+        /* A timeout or a signal: Mono signals the thread while it waits for it at exit. */
         if (shutting_down && shutting_down()) return 0;
+    }
     while ((fd = accept4(p->lfd, NULL, NULL, SOCK_CLOEXEC)) < 0 && errno == EINTR) ;
     if (fd < 0) return 0;
     p->cfd = fd;
@@ -305,9 +323,7 @@ struct last_input_info { int cbSize, dwTime; };
 /* The user counts as active now (dwTime is the tick count, as Environment.TickCount reads it). */
 struct last_input_info GetLastInputInfo(struct last_input_info *info)
 {
-    struct timespec ts;
-    clock_gettime(CLOCK_MONOTONIC, &ts);
-    if (info) info->dwTime = (int)(uint32_t)(ts.tv_sec * 1000 + ts.tv_nsec / 1000000);
+    if (info) info->dwTime = (int)(uint32_t)now_ms();
     return info ? *info : (struct last_input_info){ 0, 0 };
 }
 
