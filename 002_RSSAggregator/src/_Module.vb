@@ -3441,6 +3441,8 @@ GoToFinishUp:
             Catch ex As Exception
                 weatherXMLProblem = "Problem interpreting XML document: " & ex.Message
                 Return False
+            Finally
+                ResponseReader.Close()
             End Try
             weatherXMLProblem = ""
             Return True
