@@ -3520,10 +3520,10 @@ GoToFinishUp:
                     OrElse xmlWeather.DocumentElement.SelectSingleNode("cc") Is Nothing Then
                         weatherXMLProblem = "The Weather Channel feed is missing a mandatory node"
                     Else
-                        If Not xmlLocation.SelectSingleNode("loc") Is Nothing Then
-                            xmlLocation.RemoveChild(xmlLocation.SelectSingleNode("loc"))
+                        If Not xmlLocation.SelectSingleNode("cc") Is Nothing Then
+                            xmlLocation.RemoveChild(xmlLocation.SelectSingleNode("cc"))
                         End If
-                        Dim newNode As XmlNode = xmlSettings.ImportNode(xmlWeather.DocumentElement.SelectSingleNode("loc"), True)
+                        Dim newNode As XmlNode = xmlSettings.ImportNode(xmlWeather.DocumentElement.SelectSingleNode("cc"), True)
                         xmlLocation.AppendChild(newNode)
                         xmlLocation.SelectSingleNode("CCLastAccessed").InnerText = Now().ToString("s")
                         Return True
