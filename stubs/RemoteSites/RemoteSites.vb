@@ -6,7 +6,7 @@
 '
 '   mono RemoteSites.exe [port]        (port 8089 when none is given)
 
-Module Server
+Public Module Server
 
     Public dataFolder As String = AppDomain.CurrentDomain.BaseDirectory
 
