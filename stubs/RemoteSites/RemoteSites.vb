@@ -2,13 +2,14 @@
 ' service at xoap.weather.com (RSSAggregator's weather) and the list of aggregators at
 ' www.QuadeVik.example (RSSSubscribe's "Update list of aggregators"). It listens on 127.0.0.1
 ' and answers as an HTTP proxy would; the programs reach it through their proxy settings.
-' Every answer is made from the data files beside it: Weather.xml and AggregatorList.xml.
+' Every answer is made from the data files in the RemoteSites folder beside it: Weather.xml and
+' AggregatorList.xml.
 '
 '   mono RemoteSites.exe [port]        (port 8089 when none is given)
 
 Public Module Server
 
-    Public dataFolder As String = AppDomain.CurrentDomain.BaseDirectory
+    Public dataFolder As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RemoteSites")
 
     Public Sub Main(ByVal args() As String)
         Dim port As Integer = 8089
