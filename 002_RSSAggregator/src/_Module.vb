@@ -1739,8 +1739,12 @@ GoToFinishUp:
         ' Put the request into the state object so it can be passed around.
         myRequestState.allDone = New ManualResetEvent(False)
 
-        ' Issue the async request.
+        ' Issue the async request. Under Mono the request's own steps would queue on the window
+        ' thread's context, which the wait below blocks, so it is issued without that context.
+        Dim windowContext As SynchronizationContext = SynchronizationContext.Current
+        SynchronizationContext.SetSynchronizationContext(Nothing)
         Dim asyncResult As IAsyncResult = myHttpWebRequest.BeginGetResponse(New AsyncCallback(AddressOf RespCallback), myRequestState)
+        SynchronizationContext.SetSynchronizationContext(windowContext)
 
         ' Time out the request after 60 seconds
         ThreadPool.RegisterWaitForSingleObject(asyncResult.AsyncWaitHandle, New WaitOrTimerCallback(AddressOf TimeoutCallback), myHttpWebRequest, 60000, True)
@@ -3437,6 +3441,8 @@ GoToFinishUp:
             Catch ex As Exception
                 weatherXMLProblem = "Problem interpreting XML document: " & ex.Message
                 Return False
+            Finally
+                ResponseReader.Close()
             End Try
             weatherXMLProblem = ""
             Return True
@@ -3514,10 +3520,10 @@ GoToFinishUp:
                     OrElse xmlWeather.DocumentElement.SelectSingleNode("cc") Is Nothing Then
                         weatherXMLProblem = "The Weather Channel feed is missing a mandatory node"
                     Else
-                        If Not xmlLocation.SelectSingleNode("loc") Is Nothing Then
-                            xmlLocation.RemoveChild(xmlLocation.SelectSingleNode("loc"))
+                        If Not xmlLocation.SelectSingleNode("cc") Is Nothing Then
+                            xmlLocation.RemoveChild(xmlLocation.SelectSingleNode("cc"))
                         End If
-                        Dim newNode As XmlNode = xmlSettings.ImportNode(xmlWeather.DocumentElement.SelectSingleNode("loc"), True)
+                        Dim newNode As XmlNode = xmlSettings.ImportNode(xmlWeather.DocumentElement.SelectSingleNode("cc"), True)
                         xmlLocation.AppendChild(newNode)
                         xmlLocation.SelectSingleNode("CCLastAccessed").InnerText = Now().ToString("s")
                         Return True
