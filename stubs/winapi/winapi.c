@@ -92,11 +92,15 @@ int ConnectNamedPipe(int h, int overlapped)
 {
     int (*shutting_down)(void) = (int (*)(void))dlsym(RTLD_DEFAULT, "mono_runtime_is_shutting_down");
     struct pipe *p = get_pipe(h);
-    int fd;
+    int fd, r;
+    struct pollfd w;
     if (!p) return 0;
     if (p->cfd >= 0) return 1;
-    while (!wait_fd(p->lfd, POLLIN, 200))
-        if (shutting_down && shutting_down()) return 0;
+    w.fd = p->lfd; w.events = POLLIN; w.revents = 0;
+    /* A signal ends a wait too (Mono sends them often while it stops threads at exit), so the
+     * check is not starved by waits begun again. */
+    while ((r = poll(&w, 1, 200)) <= 0)
+        if ((r < 0 && errno != EINTR) || (shutting_down && shutting_down())) return 0;
     while ((fd = accept4(p->lfd, NULL, NULL, SOCK_CLOEXEC)) < 0 && errno == EINTR) ;
     if (fd < 0) return 0;
     p->cfd = fd;

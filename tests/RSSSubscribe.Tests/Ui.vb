@@ -20,6 +20,8 @@ Friend Class Ui
         info.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(Home, ".local/share")
         info.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Home, "registry")
         info.EnvironmentVariables("MONO_IOMAP") = "all"
+        ' Its named pipe (stubs/winapi) in its own folder, apart from other programs and tests.
+        info.EnvironmentVariables("WINAPI_PIPE_DIR") = Home
         ' The Notepad stand-in is built beside the tests.
         info.EnvironmentVariables("PATH") = Folder & ":" & Environment.GetEnvironmentVariable("PATH")
         Dim program As Process = Process.Start(info)
