@@ -296,7 +296,7 @@ AddedAlready:
                 xmlChannelCounter = 0
                 For Each xmlChannel In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
                     xmlChannelCounter = xmlChannelCounter + 1
-                    If xmlChannel.SelectSingleNode("Category").InnerText = xmlCategory _
+                    If UCase(xmlChannel.SelectSingleNode("Category").InnerText) = UCase(xmlCategory) _
                     OrElse (xmlCategory = "Uncategorised" _
                     AndAlso xmlChannel.SelectSingleNode("Category").InnerText = "") Then
                         ' Now add a channel from the xmlfile
@@ -1037,7 +1037,7 @@ EntitiesDone:
         ' Check whether there is a download in progress and deal with them
         initForm.Timer.Enabled = False
         ' The polling timer is off while either question is open, so no poll starts during the
-        ' dialog. Answering No to shutting down turns it back on.
+        ' dialog. Not shutting down, after either question, turns it back on.
         If downloadInProgress Then
             If MessageBox.Show("There is a download in progress are you sure you want to cancel it?." & vbCrLf & _
              "If so, click 'Yes' to display the download summary and the cancellation button." & vbCrLf & _
@@ -1050,8 +1050,8 @@ EntitiesDone:
                     downloadsForm.WindowState = FormWindowState.Normal
                 End If
                 downloadsForm.Activate()
-                Exit Sub
             End If
+            initForm.Timer.Enabled = True
 
         Else
             If MessageBox.Show("Are you sure you want to shut down the Aggregator?" & vbCrLf & _
@@ -1082,7 +1082,7 @@ EntitiesDone:
             SaveSettings()
 
             Try
-                File.Delete(IO.Path.Combine(Application.StartupPath, "ChannelDetail.html"))
+                File.Delete(IO.Path.Combine(userDirectory, "ChannelDetail.html"))
             Catch
             End Try
             ' Get rid of the icon in the system tray and close up
@@ -1216,8 +1216,8 @@ EntitiesDone:
 
         ' Handle displaying an alert if there are any there
         If Not alertShowing Then
-            If Not (xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Alert") Is Nothing _
-            AndAlso xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Items/Item/Alert") Is Nothing) Then
+            If Not (xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Alert").Count = 0 _
+            AndAlso xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Items/Item/Alert").Count = 0) Then
                 If Not suppressAlerts Then
                     ' The alert form is created once and kept. A form that has since been disposed
                     ' throws ObjectDisposedException, which is ignored here.
@@ -2067,7 +2067,7 @@ GoToFinishUp:
                 Case "weekly"
                     SyncPeriod = 7 * 24 * 60 / SyncFrequency
                 Case "yearly"
-                    SyncPeriod = 365 * 7 * 24 * 60 / SyncFrequency
+                    SyncPeriod = 365 * 24 * 60 / SyncFrequency
                 Case Else
                     SyncPeriod = 0
             End Select

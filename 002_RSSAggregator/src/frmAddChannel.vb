@@ -168,9 +168,8 @@ Public Class frmAddChannel
                         Dim xnmRSS02Manager As New XmlNamespaceManager(rssNewDoc.NameTable)
                         xnmRSS02Manager.AddNamespace("atom", "http://www.w3.org/2005/Atom")
                         xmlAtom = rssNewDoc.SelectSingleNode("atom:feed/atom:title", xnmRSS02Manager)
-                        ' Either Atom branch always goes on to save, skipping the format prompt;
-                        ' if neither title is found the channel is titled "New channel".
-                        GoTo OnYeah
+                        ' A document with neither Atom title falls through to the format prompt.
+                        If Not (xmlAtom Is Nothing) Then GoTo OnYeah
                     End If
                 Else
                     xmlNews = rssNewDoc.SelectSingleNode("rdf:RDF/rss:channel/rss:title", xnmRSS1Manager)

@@ -121,7 +121,7 @@ Partial Public Class frmMain
         ' Tidy up
         Try
             ' The file may not exist, so errors are ignored.
-            System.IO.File.Delete(System.IO.Path.Combine(Application.StartupPath, "ChannelDetail.html"))
+            System.IO.File.Delete(System.IO.Path.Combine(userDirectory, "ChannelDetail.html"))
         Catch
         End Try
 

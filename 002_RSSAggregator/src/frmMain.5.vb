@@ -152,7 +152,7 @@ Partial Public Class frmMain
                                             ' Every item must have a Status child, or this loop
                                             ' throws.
                                             For Each testNode In channelXmlNode.SelectSingleNode("Items").ChildNodes
-                                                If (testNode.SelectSingleNode("Status").InnerText = "New") OrElse testNode.SelectSingleNode("Status").InnerText = "Changed" Then
+                                                If (testNode.SelectSingleNode("Status").InnerText = "New") OrElse testNode.SelectSingleNode("Status").InnerText = "Change" Then
                                                     found = True
                                                 End If
                                             Next
@@ -311,7 +311,7 @@ Partial Public Class frmMain
                             Dim found As Boolean = False
                             Dim testNode As Xml.XmlNode
                             For Each testNode In tmpChannel.SelectSingleNode("Items").ChildNodes
-                                If (testNode.SelectSingleNode("Status").InnerText = "New") OrElse testNode.SelectSingleNode("Status").InnerText = "Changed" Then
+                                If (testNode.SelectSingleNode("Status").InnerText = "New") OrElse testNode.SelectSingleNode("Status").InnerText = "Change" Then
                                     found = True
                                 End If
                             Next
@@ -551,7 +551,7 @@ Partial Public Class frmMain
         If Not MyChannelNode.SelectSingleNode("New") Is Nothing Then 'check for a new item
             Dim found As Boolean = False
             For Each testNode As XmlNode In MyChannelNode.SelectSingleNode("Items").ChildNodes
-                If (testNode.SelectSingleNode("Status").InnerText = "New") OrElse (testNode.SelectSingleNode("Status").InnerText = "Changed") Then 'there is still one
+                If (testNode.SelectSingleNode("Status").InnerText = "New") OrElse (testNode.SelectSingleNode("Status").InnerText = "Change") Then 'there is still one
                     found = True
                     Exit For
                 End If

@@ -381,10 +381,10 @@ Partial Public Class frmMain
             If clickedTreeViewNode.Text <> exchangeCategory Then
                 ' Start the rename process
                 Dim thisNode As XmlNode
-                ' The match is exact and case-sensitive. Channels without a Category element are
-                ' not touched.
+                ' The match ignores case, as the category tree groups names. Channels without a
+                ' Category element are not touched.
                 For Each thisNode In CType(xmlSettings.DocumentElement, XmlNode).SelectNodes("Channels/Channel/Category")
-                    If thisNode.InnerText = clickedTreeViewNode.Text Then
+                    If UCase(thisNode.InnerText) = UCase(clickedTreeViewNode.Text) Then
                         thisNode.InnerText = exchangeCategory
                     End If
                 Next

@@ -130,7 +130,7 @@ Exit_Sub:
 
 
     Private Sub Browser_BeforeNavigate2(ByVal sender As Object, ByVal e As AxSHDocVw.DWebBrowserEvents2_BeforeNavigate2Event) Handles Browser.BeforeNavigate2
-        lastURLRequest = e.uRL
+        lastURLRequested = e.uRL
 
 
     End Sub

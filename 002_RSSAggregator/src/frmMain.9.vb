@@ -67,7 +67,7 @@ Partial Public Class frmMain
                         sCatBF = True
                         For Each nodRoot In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
                             If Not nodRoot.SelectSingleNode("Category") Is Nothing Then
-                                sThisCat = nodRoot.SelectSingleNode("Category").InnerText
+                                sThisCat = Trim(nodRoot.SelectSingleNode("Category").InnerText)
                                 If sThisCat = "" Then
                                     ' A blank or missing category is held under this placeholder
                                     ' so it usually sorts after the named categories. It is
@@ -380,7 +380,7 @@ CategoryCheckedOK:
                 ElseIf Not itmList.Attributes("title") Is Nothing AndAlso itmList.Attributes("title").Value <> "" Then
                     strTitle = itmList.Attributes("title").Value
                 Else
-                    strTitle = itmList.Attributes("xmlUrl").Value
+                    strTitle = strXMLName
                 End If
 
                 'Ok, we have it.  Does it exist in our list?
@@ -441,7 +441,7 @@ CategoryCheckedOK:
                                 nodRoot.InnerText = itmList.Attributes("htmlurl").Value
                                 .AppendChild(nodRoot)
                             ElseIf Not itmList.Attributes("url") Is Nothing AndAlso itmList.Attributes("url").Value <> "" Then
-                                nodRoot = xmlSettings.CreateElement("url")
+                                nodRoot = xmlSettings.CreateElement("htmlURL")
                                 nodRoot.InnerText = itmList.Attributes("url").Value
                                 .AppendChild(nodRoot)
                             End If
