@@ -1739,8 +1739,12 @@ GoToFinishUp:
         ' Put the request into the state object so it can be passed around.
         myRequestState.allDone = New ManualResetEvent(False)
 
-        ' Issue the async request.
+        ' Issue the async request. It is issued with no synchronization context, so the runtime
+        ' does not post its completion back to this thread, which waits below.
+        Dim callerContext As SynchronizationContext = SynchronizationContext.Current
+        SynchronizationContext.SetSynchronizationContext(Nothing)
         Dim asyncResult As IAsyncResult = myHttpWebRequest.BeginGetResponse(New AsyncCallback(AddressOf RespCallback), myRequestState)
+        SynchronizationContext.SetSynchronizationContext(callerContext)
 
         ' Time out the request after 60 seconds
         ThreadPool.RegisterWaitForSingleObject(asyncResult.AsyncWaitHandle, New WaitOrTimerCallback(AddressOf TimeoutCallback), myHttpWebRequest, 60000, True)
