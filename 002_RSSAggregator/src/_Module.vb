@@ -950,10 +950,11 @@ EntitiesDone:
     End Function
 
     ''' <summary>
-    ''' Breaks before the last space that lies within Size2Wrap characters. If the first space is
-    ''' already beyond that, the line breaks there, and a stretch with no space at all is kept
-    ''' whole. With Size2Wrap 10, "the quick brown fox" first gives "the quick". MaxLines 0 means no
-    ''' limit; otherwise output ends after MaxLines lines and "..." is appended.
+    ''' Breaks before the last space that lies within Size2Wrap characters, unless the rest fits. If
+    ''' the first space is already beyond that, the line breaks there, and a stretch with no space at
+    ''' all is kept whole. With Size2Wrap 10, "the quick brown fox" gives "the quick" and "brown
+    ''' fox". MaxLines 0 means no limit; otherwise output ends after MaxLines lines and "..." is
+    ''' appended.
     ''' </summary>
     Public Function WrapText(ByVal x As String, ByVal Size2Wrap As Integer, ByVal MaxLines As Integer) As String
         ' Wraps text with carriage return/line feeds - limiting the number of lines if required.
@@ -979,9 +980,9 @@ EntitiesDone:
                     End If
                 End If
             Next
-            ' After the For loop textLength is Len(x) + 1, so with no space the Left below takes
-            ' the whole remaining text.
-            If NextSpacePosition = -1 Then NextSpacePosition = textLength
+            ' After the For loop textLength is Len(x) + 1, so with no space, or when the rest fits,
+            ' the Left below takes the whole remaining text.
+            If NextSpacePosition = -1 OrElse Len(x) <= Size2Wrap Then NextSpacePosition = textLength
             If WrappedText <> "" Then
                 WrappedText += vbCrLf
             End If
