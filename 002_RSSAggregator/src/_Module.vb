@@ -1217,8 +1217,8 @@ EntitiesDone:
 
         ' Handle displaying an alert if there are any there
         If Not alertShowing Then
-            If Not (xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Alert").Count = 0 _
-            AndAlso xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Items/Item/Alert").Count = 0) Then
+            If Not (xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Alert") Is Nothing _
+            AndAlso xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Items/Item/Alert") Is Nothing) Then
                 If Not suppressAlerts Then
                     ' The alert form is created once and kept. A form that has since been disposed
                     ' throws ObjectDisposedException, which is ignored here.
