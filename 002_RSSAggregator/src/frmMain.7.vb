@@ -306,7 +306,7 @@ Partial Public Class frmMain
                         foundNew = False
                         For Each enclosureNode In channelNode.SelectSingleNode("Items").ChildNodes
                             If enclosureNode.SelectSingleNode("Status").InnerText = "New" OrElse _
-                               enclosureNode.SelectSingleNode("Status").InnerText = "Changed" Then
+                               enclosureNode.SelectSingleNode("Status").InnerText = "Change" Then
                                 foundNew = True
                             End If
                         Next enclosureNode
