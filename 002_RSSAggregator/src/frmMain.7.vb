@@ -32,9 +32,9 @@ Partial Public Class frmMain
                 "alt=""" & xmlNode.SelectSingleNode("Image/Title").InnerText & """")
             If Not xmlNode.SelectSingleNode("Image/Height") Is Nothing AndAlso _
                     xmlNode.SelectSingleNode("Image/Height").InnerText <> "" Then _
-                        w.Write(" height=""" & String.Format(xmlNode.SelectSingleNode("Image/Height").InnerText, "#0") & """")
+                        w.Write(" height=""" & String.Format("{0:#0}", Val(xmlNode.SelectSingleNode("Image/Height").InnerText)) & """")
             If Not xmlNode.SelectSingleNode("Image/Width") Is Nothing AndAlso _
-                    xmlNode.SelectSingleNode("Image/Width").InnerText <> "" Then w.Write(" width=""" & String.Format(xmlNode.SelectSingleNode("Image/Width").InnerText, "#0") & """")
+                    xmlNode.SelectSingleNode("Image/Width").InnerText <> "" Then w.Write(" width=""" & String.Format("{0:#0}", Val(xmlNode.SelectSingleNode("Image/Width").InnerText)) & """")
             w.Write(" /></a>")
         End If
         If xmlNode.SelectSingleNode("htmlURL") Is Nothing OrElse xmlNode.SelectSingleNode("htmlURL").InnerText = "" Then
