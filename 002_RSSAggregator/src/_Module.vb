@@ -296,7 +296,7 @@ AddedAlready:
                 xmlChannelCounter = 0
                 For Each xmlChannel In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
                     xmlChannelCounter = xmlChannelCounter + 1
-                    If xmlChannel.SelectSingleNode("Category").InnerText = xmlCategory _
+                    If UCase(xmlChannel.SelectSingleNode("Category").InnerText) = UCase(xmlCategory) _
                     OrElse (xmlCategory = "Uncategorised" _
                     AndAlso xmlChannel.SelectSingleNode("Category").InnerText = "") Then
                         ' Now add a channel from the xmlfile
@@ -950,10 +950,11 @@ EntitiesDone:
     End Function
 
     ''' <summary>
-    ''' Breaks before the last space that lies within Size2Wrap characters. If the first space is
-    ''' already beyond that, the line breaks there, and a stretch with no space at all is kept
-    ''' whole. With Size2Wrap 10, "the quick brown fox" first gives "the quick". MaxLines 0 means no
-    ''' limit; otherwise output ends after MaxLines lines and "..." is appended.
+    ''' Breaks before the last space that lies within Size2Wrap characters, unless the rest fits. If
+    ''' the first space is already beyond that, the line breaks there, and a stretch with no space at
+    ''' all is kept whole. With Size2Wrap 10, "the quick brown fox" gives "the quick" and "brown
+    ''' fox". MaxLines 0 means no limit; otherwise output ends after MaxLines lines and "..." is
+    ''' appended.
     ''' </summary>
     Public Function WrapText(ByVal x As String, ByVal Size2Wrap As Integer, ByVal MaxLines As Integer) As String
         ' Wraps text with carriage return/line feeds - limiting the number of lines if required.
@@ -979,9 +980,9 @@ EntitiesDone:
                     End If
                 End If
             Next
-            ' After the For loop textLength is Len(x) + 1, so with no space the Left below takes
-            ' the whole remaining text.
-            If NextSpacePosition = -1 Then NextSpacePosition = textLength
+            ' After the For loop textLength is Len(x) + 1, so with no space, or when the rest fits,
+            ' the Left below takes the whole remaining text.
+            If NextSpacePosition = -1 OrElse Len(x) <= Size2Wrap Then NextSpacePosition = textLength
             If WrappedText <> "" Then
                 WrappedText += vbCrLf
             End If
@@ -1037,7 +1038,7 @@ EntitiesDone:
         ' Check whether there is a download in progress and deal with them
         initForm.Timer.Enabled = False
         ' The polling timer is off while either question is open, so no poll starts during the
-        ' dialog. Answering No to shutting down turns it back on.
+        ' dialog. Not shutting down, after either question, turns it back on.
         If downloadInProgress Then
             If MessageBox.Show("There is a download in progress are you sure you want to cancel it?." & vbCrLf & _
              "If so, click 'Yes' to display the download summary and the cancellation button." & vbCrLf & _
@@ -1050,8 +1051,8 @@ EntitiesDone:
                     downloadsForm.WindowState = FormWindowState.Normal
                 End If
                 downloadsForm.Activate()
-                Exit Sub
             End If
+            initForm.Timer.Enabled = True
 
         Else
             If MessageBox.Show("Are you sure you want to shut down the Aggregator?" & vbCrLf & _
@@ -1082,7 +1083,7 @@ EntitiesDone:
             SaveSettings()
 
             Try
-                File.Delete(IO.Path.Combine(Application.StartupPath, "ChannelDetail.html"))
+                File.Delete(IO.Path.Combine(userDirectory, "ChannelDetail.html"))
             Catch
             End Try
             ' Get rid of the icon in the system tray and close up
@@ -1739,8 +1740,12 @@ GoToFinishUp:
         ' Put the request into the state object so it can be passed around.
         myRequestState.allDone = New ManualResetEvent(False)
 
-        ' Issue the async request.
+        ' Issue the async request. Under Mono the request's own steps would queue on the window
+        ' thread's context, which the wait below blocks, so it is issued without that context.
+        Dim windowContext As SynchronizationContext = SynchronizationContext.Current
+        SynchronizationContext.SetSynchronizationContext(Nothing)
         Dim asyncResult As IAsyncResult = myHttpWebRequest.BeginGetResponse(New AsyncCallback(AddressOf RespCallback), myRequestState)
+        SynchronizationContext.SetSynchronizationContext(windowContext)
 
         ' Time out the request after 60 seconds
         ThreadPool.RegisterWaitForSingleObject(asyncResult.AsyncWaitHandle, New WaitOrTimerCallback(AddressOf TimeoutCallback), myHttpWebRequest, 60000, True)
@@ -2067,7 +2072,7 @@ GoToFinishUp:
                 Case "weekly"
                     SyncPeriod = 7 * 24 * 60 / SyncFrequency
                 Case "yearly"
-                    SyncPeriod = 365 * 7 * 24 * 60 / SyncFrequency
+                    SyncPeriod = 365 * 24 * 60 / SyncFrequency
                 Case Else
                     SyncPeriod = 0
             End Select
@@ -3437,6 +3442,8 @@ GoToFinishUp:
             Catch ex As Exception
                 weatherXMLProblem = "Problem interpreting XML document: " & ex.Message
                 Return False
+            Finally
+                ResponseReader.Close()
             End Try
             weatherXMLProblem = ""
             Return True
@@ -3514,10 +3521,10 @@ GoToFinishUp:
                     OrElse xmlWeather.DocumentElement.SelectSingleNode("cc") Is Nothing Then
                         weatherXMLProblem = "The Weather Channel feed is missing a mandatory node"
                     Else
-                        If Not xmlLocation.SelectSingleNode("loc") Is Nothing Then
-                            xmlLocation.RemoveChild(xmlLocation.SelectSingleNode("loc"))
+                        If Not xmlLocation.SelectSingleNode("cc") Is Nothing Then
+                            xmlLocation.RemoveChild(xmlLocation.SelectSingleNode("cc"))
                         End If
-                        Dim newNode As XmlNode = xmlSettings.ImportNode(xmlWeather.DocumentElement.SelectSingleNode("loc"), True)
+                        Dim newNode As XmlNode = xmlSettings.ImportNode(xmlWeather.DocumentElement.SelectSingleNode("cc"), True)
                         xmlLocation.AppendChild(newNode)
                         xmlLocation.SelectSingleNode("CCLastAccessed").InnerText = Now().ToString("s")
                         Return True
