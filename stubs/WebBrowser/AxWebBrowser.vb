@@ -35,6 +35,7 @@ Namespace AxSHDocVw
             page.Dock = DockStyle.Fill
             page.Font = New Font(page.Font.FontFamily, ZoomSizes(zoom))
             linkList.Dock = DockStyle.Bottom
+            linkList.BackColor = SystemColors.Window
             linkList.IntegralHeight = False
             linkList.Height = 80
             Controls.Add(page)
@@ -58,6 +59,12 @@ Namespace AxSHDocVw
         End Sub
 
 #End Region
+
+        ' Focus (as after Navigate) goes to the page's text.
+        Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
+            MyBase.OnGotFocus(e)
+            page.Focus()
+        End Sub
 
         Public ReadOnly Property LocationURL() As String
             Get
