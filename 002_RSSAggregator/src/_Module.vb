@@ -1739,8 +1739,12 @@ GoToFinishUp:
         ' Put the request into the state object so it can be passed around.
         myRequestState.allDone = New ManualResetEvent(False)
 
-        ' Issue the async request.
+        ' Issue the async request. Under Mono the request's own steps would queue on the window
+        ' thread's context, which the wait below blocks, so it is issued without that context.
+        Dim windowContext As SynchronizationContext = SynchronizationContext.Current
+        SynchronizationContext.SetSynchronizationContext(Nothing)
         Dim asyncResult As IAsyncResult = myHttpWebRequest.BeginGetResponse(New AsyncCallback(AddressOf RespCallback), myRequestState)
+        SynchronizationContext.SetSynchronizationContext(windowContext)
 
         ' Time out the request after 60 seconds
         ThreadPool.RegisterWaitForSingleObject(asyncResult.AsyncWaitHandle, New WaitOrTimerCallback(AddressOf TimeoutCallback), myHttpWebRequest, 60000, True)
