@@ -66,19 +66,15 @@ Look_For_Links:
                     If Trim(Browser.Document.all(i).href) <> "" Then
                         Dim Href As String
                         Href = Trim(Browser.Document.all(i).href)
-                        ' Turns a relative href into an absolute one using the current page's host
-                        ' or directory.
+                        ' Turns a relative href into an absolute one against the current page's
+                        ' address.
                         If Not Href.ToLower.StartsWith("http") Then
                             If Href.ToLower.StartsWith("www") Then
                                 Href = "http://" + Href
                             ElseIf Href.StartsWith("//") Then
                                 Href = "http:" + Href
-                            ElseIf Href.StartsWith("/") Then
-                                Href = "http://" & Browser.Document.location.hostname & Href
-                            ElseIf CStr(Browser.Document.location.pathname).LastIndexOf("/") < 0 Then
-                                Href = Browser.Document.location.pathname & "/" & Href
                             Else
-                                Href = CStr(Browser.Document.location.pathname).Substring(0, CStr(Browser.Document.location.pathname).LastIndexOf("/") + 1) + Href
+                                Href = New Uri(New Uri(Browser.LocationURL), Href).AbsoluteUri
                             End If
                         End If
 
