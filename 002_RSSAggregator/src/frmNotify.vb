@@ -196,7 +196,7 @@ Public Class frmNotify
                     If Not .SelectSingleNode("Proxy/EncryptedProxyPassword") Is Nothing Then
                         ' Remove unencrypted proxy password if it is there
                         If Not .SelectSingleNode("Proxy/ProxyPassword") Is Nothing Then
-                            .RemoveChild(.SelectSingleNode("Proxy/ProxyPassword"))
+                            .SelectSingleNode("Proxy").RemoveChild(.SelectSingleNode("Proxy/ProxyPassword"))
                         End If
 
                         ' Decrypt the proxy password
@@ -204,6 +204,7 @@ Public Class frmNotify
                             ' Tell the user of the problem
                             MessageBox.Show("Decryption of the proxy password failed.  Problem is: " & strDecrypted, "Decryption problem", MessageBoxButtons.OK)
                             Application.Exit()
+                            End
                         End If
                         ' Write the clear proxy password back to the XML
                         miscNode = xmlSettings.CreateElement("ProxyPassword")
@@ -227,6 +228,7 @@ Public Class frmNotify
                                 ' Tell the user of the problem
                                 MessageBox.Show("Decryption of the channel password failed.  Problem is: " & strDecrypted, "Decryption problem", MessageBoxButtons.OK)
                                 Application.Exit()
+                                End
                             End If
                             ' Write the clear channel password back to the XML
                             miscNode = xmlSettings.CreateElement("Password")
