@@ -38,18 +38,86 @@ Public Class ExtrasDownloadTests
         Return xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel/Items/Item[Title='" & title & "']")
     End Function
 
+    ''' <summary>The timer polls and then the downloader runs until the missing enclosure has failed.</summary>
+    Private Sub PollAndDownload()
+        initForm.Timer.Interval = 100
+        Assert.True(ExtrasServer.PumpUntil(Function() Item("gone.mp3") IsNot Nothing AndAlso Item("gone.mp3").SelectSingleNode("Download") IsNot Nothing))
+        initForm.Timer.Enabled = False
+    End Sub
+
     <Fact>
     Public Sub ThePollQueuesEnclosuresUnderTheLimitAndTheDownloaderFetchesThem()
         StartWithPodcast()
 
-        initForm.Timer.Interval = 100
-        Dim ok As Boolean = ExtrasServer.PumpUntil(Function() Item("gone.mp3") IsNot Nothing AndAlso Item("gone.mp3").SelectSingleNode("Download") IsNot Nothing)
-        Assert.True(ok, xmlSettings.DocumentElement.OuterXml)
+        PollAndDownload()
 
         Assert.Equal("small.mp3", Item("small.mp3").SelectSingleNode("Download/FileName").InnerText)
         Assert.Equal(3000, New FileInfo(Path.Combine(folder, "small.mp3")).Length)
         Assert.Equal(Path.Combine(folder, "small.mp3"), Item("small.mp3").SelectSingleNode("Download/FullFileName").InnerText)
         Assert.Null(Item("big.mp3").SelectSingleNode("Download"))
         Assert.StartsWith("Problem getting the file: ", Item("gone.mp3").SelectSingleNode("Download/Problem").InnerText)
+    End Sub
+
+    Private Function Rows() As String()
+        Return downloadsForm.listDLs.Items.Cast(Of ListViewItem)().Select(Function(row) row.Text & " | " & row.SubItems(1).Text).ToArray()
+    End Function
+
+    Private Sub Choose(ByVal title As String)
+        downloadsForm.listDLs.Items.Cast(Of ListViewItem)().First(Function(row) row.Text = "Pod / " & title).Selected = True
+    End Sub
+
+    <Fact>
+    Public Sub TheDownloadsWindowQueuesDropsReinstatesAndRequeuesAndKeepsItsHideOptions()
+        StartWithPodcast()
+        PollAndDownload()
+        initForm.NotifyIcon.ContextMenu.MenuItems(1).PerformClick()
+
+        Assert.Equal({"Pod / small.mp3 | Downloaded to " & Path.Combine(folder, "small.mp3"), "Pod / big.mp3 | Manual download 49K",
+                      "Pod / gone.mp3 | " & Item("gone.mp3").SelectSingleNode("Download/Problem").InnerText}, Rows())
+        Choose("big.mp3")
+        downloadsForm.btnQueue.PerformClick()
+        Assert.Equal("Pod / big.mp3 | Queued for downloading", Rows()(1))
+        Choose("small.mp3")
+        Aggregator.WhileAnswering(Sub(shown) If shown.Text = "Delete downloaded file?" Then shown.DialogResult = DialogResult.Yes,
+                                  Sub() downloadsForm.btnDrop.PerformClick())
+        Assert.Equal("Pod / small.mp3 | Dropped", Rows()(0))
+        Assert.False(File.Exists(Path.Combine(folder, "small.mp3")))
+        Assert.Equal("Reins.", downloadsForm.btnDrop.Text)
+        downloadsForm.btnDrop.PerformClick()
+        Assert.Equal("Pod / small.mp3 | Queued for downloading", Rows()(0))
+        downloadsForm.btnResetProblems.PerformClick()
+        Assert.Equal("Pod / gone.mp3 | Queued for downloading", Rows()(2))
+        downloadsForm.cbHideDropped.Checked = True
+        downloadsForm.btnHide.PerformClick()
+        Assert.False(downloadShowing)
+        Assert.NotNull(xmlSettings.DocumentElement.SelectSingleNode("downloadsHideDropped"))
+        Assert.NotEqual("", xmlSettings.DocumentElement.SelectSingleNode("DownloadsWindow/FormColumn2").InnerText)
+
+        initForm.DownloaderTimer.Interval = 100
+        Assert.True(ExtrasServer.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download/FullFileName") IsNot Nothing))
+        Assert.Equal(50000, New FileInfo(Path.Combine(folder, "big.mp3")).Length)
+        initForm.NotifyIcon.ContextMenu.MenuItems(1).PerformClick()
+        Assert.True(downloadsForm.cbHideDropped.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub TheTreesRightClickQueuesAndDropsADownload()
+        StartWithPodcast()
+        PollAndDownload()
+        initForm.NotifyIcon.ContextMenu.MenuItems(0).PerformClick()
+        mainForm.TreeView.ExpandAll()
+        Dim node As TreeNode = mainForm.TreeView.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.Contains("big.mp3"))
+        Dim rightClick As Func(Of String, MenuItem) = Function(text)
+                                                          GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mainForm.TreeView, {New MouseEventArgs(MouseButtons.Right, 1, node.Bounds.X + 2, node.Bounds.Y + 2, 0)})
+                                                          Return mainForm.TreeView.ContextMenu.MenuItems.Cast(Of MenuItem)().First(Function(m) m.Text = text)
+                                                      End Function
+
+        rightClick("Queue this download").PerformClick()
+        Assert.NotNull(Item("big.mp3").SelectSingleNode("Force"))
+        Assert.Equal(6, node.ImageIndex)
+        rightClick("Drop this download").PerformClick()
+        Assert.Null(Item("big.mp3").SelectSingleNode("Force"))
+        Assert.NotNull(Item("big.mp3").SelectSingleNode("Download/Drop"))
+        Assert.Equal("Ignore", Item("big.mp3").SelectSingleNode("Status").InnerText)
     End Sub
 End Class
