@@ -58,6 +58,24 @@ Public Class ExtrasDownloadTests
         Assert.StartsWith("Problem getting the file: ", Item("gone.mp3").SelectSingleNode("Download/Problem").InnerText)
     End Sub
 
+    <Fact>
+    Public Sub NothingIsFetchedOutsideTheTimeWindowAndAllowAllDownloadsTakesTheBigOneToo()
+        StartWithPodcast("<TimeLimitFrom>" & Now.AddHours(2).ToString("HH:mm") & "</TimeLimitFrom><TimeLimitTo>" & Now.AddHours(3).ToString("HH:mm") & "</TimeLimitTo>")
+        initForm.Timer.Interval = 100
+        Assert.True(ExtrasServer.PumpUntil(Function() Item("gone.mp3") IsNot Nothing AndAlso initForm.DownloaderTimer.Interval = 60000))
+        initForm.Timer.Enabled = False
+        Assert.Null(xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel/Items/Item/Download"))
+
+        initForm.NotifyIcon.ContextMenu.MenuItems(0).PerformClick()
+        Aggregator.WhileAnswering(Sub(shown) If shown.Text = "Disable inactivity monitoring?" Then shown.DialogResult = DialogResult.No,
+                                  Sub() mainForm.mnuTDownloads.PerformClick())
+        Assert.Equal("Allow only small &downloads", mainForm.mnuTDownloads.Text)
+        xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom").InnerText = Now.AddHours(-1).ToString("HH:mm")
+        initForm.DownloaderTimer.Interval = 100
+        Assert.True(ExtrasServer.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download") IsNot Nothing))
+        Assert.Equal(50000, New FileInfo(Path.Combine(folder, "big.mp3")).Length)
+    End Sub
+
     Private Function Rows() As String()
         Return downloadsForm.listDLs.Items.Cast(Of ListViewItem)().Select(Function(row) row.Text & " | " & row.SubItems(1).Text).ToArray()
     End Function
