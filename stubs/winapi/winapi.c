@@ -5,7 +5,7 @@
  * <dllmap>. Only the called functions are here, with the argument types the callers declare.
  *
  * Named pipes: a pipe "\\.\pipe\NAME" is a Unix domain socket (SOCK_SEQPACKET, so each write is
- * one message) named NAME in one folder, $WINAPI_PIPE_DIR or else /tmp/winapi-pipes.
+ * one message) named NAME in one folder, $WINAPI_PIPE_DIR or else ~/.winapi-pipes.
  * ShowWindow and SetWindowPos act on the Windows Forms window behind the handle through Mono's
  * embedding API (the running mono exports it): Control.FromHandle(hwnd), then Visible or
  * Form.TopMost.
@@ -36,16 +36,18 @@
 static struct pipe { int used, lfd, cfd; ino_t ino; char path[sizeof(((struct sockaddr_un *)0)->sun_path)]; } pipes[MAX_PIPES];
 static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
 
-/* The socket address for "\\.\pipe\NAME"; 0 when the name doesn't fit. */
-static int pipe_address(const char *name, struct sockaddr_un *sa)
+/* The socket address for "\\.\pipe\NAME"; 0 when the name doesn't fit. A server makes the folder. */
+static int pipe_address(const char *name, struct sockaddr_un *sa, int server)
 {
-    const char *dir = getenv("WINAPI_PIPE_DIR"), *base = strrchr(name, '\\');
-    if (!dir || !*dir) dir = "/tmp/winapi-pipes";
+    const char *dir = getenv("WINAPI_PIPE_DIR"), *home = getenv("HOME"), *base = strrchr(name, '\\');
+    char folder[sizeof sa->sun_path];
+    if (dir && *dir) snprintf(folder, sizeof folder, "%s", dir);
+    else snprintf(folder, sizeof folder, "%s/.winapi-pipes", home && *home ? home : "/tmp");
     base = base ? base + 1 : name;
     memset(sa, 0, sizeof *sa);
     sa->sun_family = AF_UNIX;
-    mkdir(dir, 0700);
-    return snprintf(sa->sun_path, sizeof sa->sun_path, "%s/%s", dir, base) < (int)sizeof sa->sun_path;
+    if (server) mkdir(folder, 0700);
+    return snprintf(sa->sun_path, sizeof sa->sun_path, "%s/%s", folder, base) < (int)sizeof sa->sun_path;
 }
 
 static struct pipe *get_pipe(int h)
@@ -54,11 +56,23 @@ static struct pipe *get_pipe(int h)
     return h >= 0 && h < MAX_PIPES && pipes[h].used ? &pipes[h] : NULL;
 }
 
+static long long now_ms(void)
+{
+    struct timespec ts;
+    clock_gettime(CLOCK_MONOTONIC, &ts);
+    return ts.tv_sec * 1000LL + ts.tv_nsec / 1000000;
+}
+
+/* Waits up to ms (-1: no limit) for fd to become ready; signals don't stretch the wait. */
 static int wait_fd(int fd, short events, int ms)
 {
+    long long end = now_ms() + ms;
     struct pollfd p = { fd, events, 0 };
     int r;
-    while ((r = poll(&p, 1, ms)) < 0 && errno == EINTR) ;
+    do {
+        long long left = end - now_ms();
+        r = poll(&p, 1, ms < 0 ? -1 : left > 0 ? (int)left : 0);
+    } while (r < 0 && errno == EINTR);
     return r > 0;
 }
 
@@ -68,7 +82,7 @@ int CreateNamedPipeA(const char *name, int openMode, int pipeMode, int maxInstan
     struct sockaddr_un sa;
     struct stat st;
     int fd, i;
-    if (!pipe_address(name, &sa) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return -1;
+    if (!pipe_address(name, &sa, 1) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return -1;
     unlink(sa.sun_path);
     if (bind(fd, (struct sockaddr *)&sa, sizeof sa) < 0 || listen(fd, maxInstances > 0 ? maxInstances : 10) < 0
         || stat(sa.sun_path, &st) < 0) {
@@ -92,11 +106,15 @@ int ConnectNamedPipe(int h, int overlapped)
 {
     int (*shutting_down)(void) = (int (*)(void))dlsym(RTLD_DEFAULT, "mono_runtime_is_shutting_down");
     struct pipe *p = get_pipe(h);
-    int fd;
+    int fd, r;
+    struct pollfd w;
     if (!p) return 0;
     if (p->cfd >= 0) return 1;
-    while (!wait_fd(p->lfd, POLLIN, 200))
-        if (shutting_down && shutting_down()) return 0;
+    w.fd = p->lfd; w.events = POLLIN; w.revents = 0;
+    /* A signal ends a wait too (Mono sends them often while it stops threads at exit), so the
+     * check is not starved by waits begun again. */
+    while ((r = poll(&w, 1, 200)) <= 0)
+        if ((r < 0 && errno != EINTR) || (shutting_down && shutting_down())) return 0;
     while ((fd = accept4(p->lfd, NULL, NULL, SOCK_CLOEXEC)) < 0 && errno == EINTR) ;
     if (fd < 0) return 0;
     p->cfd = fd;
@@ -162,7 +180,7 @@ int CallNamedPipeA(const char *name, const unsigned char *in, int inSize, unsign
     int fd, ok;
     if (read) *read = 0;
     if (timeOut == 0) timeOut = 50;
-    if (!pipe_address(name, &sa) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return 0;
+    if (!pipe_address(name, &sa, 0) || (fd = socket(AF_UNIX, SOCK_SEQPACKET | SOCK_CLOEXEC, 0)) < 0) return 0;
     while ((ok = connect(fd, (struct sockaddr *)&sa, sizeof sa)) < 0 && errno == EINTR) ;
     if (ok == 0 && send(fd, in, inSize, MSG_NOSIGNAL) >= 0 && wait_fd(fd, POLLIN, timeOut))
         while ((r = recv(fd, out, outSize, 0)) < 0 && errno == EINTR) ;
@@ -305,9 +323,7 @@ struct last_input_info { int cbSize, dwTime; };
 /* The user counts as active now (dwTime is the tick count, as Environment.TickCount reads it). */
 struct last_input_info GetLastInputInfo(struct last_input_info *info)
 {
-    struct timespec ts;
-    clock_gettime(CLOCK_MONOTONIC, &ts);
-    if (info) info->dwTime = (int)(uint32_t)(ts.tv_sec * 1000 + ts.tv_nsec / 1000000);
+    if (info) info->dwTime = (int)(uint32_t)now_ms();
     return info ? *info : (struct last_input_info){ 0, 0 };
 }
 
