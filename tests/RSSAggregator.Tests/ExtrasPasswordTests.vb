@@ -18,7 +18,7 @@ Public Class ExtrasPasswordTests
     ''' saved file, and the program starts again on it while answer handles the open forms.
     ''' </summary>
     Private Sub SaveAndRestart(ByVal choose As Func(Of frmSettings, RadioButton), ByVal answer As Action(Of Form), Optional ByVal edit As Action(Of XmlDocument) = Nothing)
-        Dim folder As String = Aggregator.Start()
+        Aggregator.Start()
         Dim added As XmlDocumentFragment = xmlSettings.CreateDocumentFragment()
         added.InnerXml = "<Channel Title=""Locked""><xmlURL>http://127.0.0.1:1/feed.xml</xmlURL><Description>d</Description><UpdateFrequency>1</UpdateFrequency><UpdateUnit>Hours</UpdateUnit>" & _
             "<ShowBalloons>1</ShowBalloons><UseProxy>0</UseProxy><UserId>me</UserId><Password>pw1</Password><Items /><FlashPhrase /></Channel>"
@@ -37,15 +37,13 @@ Public Class ExtrasPasswordTests
                                   End Sub,
                                   Sub() mainForm.mnuTOptions.PerformClick())
         SaveSettings()
-        Aggregator.Stop()
 
         Dim saved As New XmlDocument
-        saved.Load(Path.Combine(folder, settingsFileName))
+        saved.Load(settingsFileName)
         Assert.Null(saved.SelectSingleNode("//Password"))
         If edit IsNot Nothing Then edit(saved)
-        saved.Save(Path.Combine(folder, settingsFileName))
-        Environment.CurrentDirectory = folder
-        Aggregator.WhileAnswering(answer, Sub() initForm = New frmNotify())
+        saved.Save(settingsFileName)
+        ExtrasRestart.Restart(answer)
     End Sub
 
     <Fact>
