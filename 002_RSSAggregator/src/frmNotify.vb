@@ -775,7 +775,8 @@ afterScreenSaver:
 
         ' Get the auto download limit
         If xmlSettings.DocumentElement.SelectSingleNode("DownloadControl") Is Nothing Then
-            ' Should never happen, but avoids errors further on
+            ' Downloads were turned off in the options while the timer waited
+            downloadProcessIsRunning = False
             Exit Sub
         End If
 

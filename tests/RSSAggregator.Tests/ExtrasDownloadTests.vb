@@ -76,6 +76,21 @@ Public Class ExtrasDownloadTests
         Assert.Equal(50000, New FileInfo(Path.Combine(folder, "big.mp3")).Length)
     End Sub
 
+    <Fact>
+    Public Sub DownloadsTurnedOffAndOnAgainInTheOptionsStartAgain()
+        StartWithPodcast()
+        PollAndDownload()
+        Dim control As XmlNode = xmlSettings.DocumentElement.RemoveChild(xmlSettings.DocumentElement.SelectSingleNode("DownloadControl"))
+        initForm.DownloaderTimer.Interval = 100
+        Assert.True(ExtrasServer.PumpUntil(Function() Not initForm.DownloaderTimer.Enabled))
+
+        xmlSettings.DocumentElement.AppendChild(control)
+        Item("big.mp3").AppendChild(xmlSettings.CreateElement("Force"))
+        initForm.Timer.Interval = 100
+        initForm.Timer.Enabled = True
+        Assert.True(ExtrasServer.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download") IsNot Nothing))
+    End Sub
+
     Private Function Rows() As String()
         Return downloadsForm.listDLs.Items.Cast(Of ListViewItem)().Select(Function(row) row.Text & " | " & row.SubItems(1).Text).ToArray()
     End Function
