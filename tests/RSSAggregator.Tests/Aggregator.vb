@@ -64,4 +64,15 @@ Friend Module Aggregator
             action()
         End Using
     End Sub
+
+    ''' <summary>Lets the program's timers and windows run until done() or the seconds pass.</summary>
+    Friend Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 20) As Boolean
+        Dim limit As Date = Now.AddSeconds(seconds)
+        Do Until done()
+            If Now > limit Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
 End Module

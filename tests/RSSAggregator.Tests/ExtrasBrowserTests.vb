@@ -4,7 +4,7 @@ Imports RSSAggregator
 Public Class ExtrasBrowserTests
     Implements IDisposable
 
-    Private ReadOnly server As New ExtrasServer
+    Private ReadOnly server As New FeedServer
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Aggregator.Stop()
@@ -19,15 +19,15 @@ Public Class ExtrasBrowserTests
     End Sub
 
     Private Sub Shows(ByVal page As String)
-        Assert.True(ExtrasServer.PumpUntil(Function() mainForm.Browser.LocationURL = server.Root & page AndAlso mainForm.Browser.Document IsNot Nothing AndAlso mainForm.Browser.Document.location.pathname = "/" & page))
+        Assert.True(Aggregator.PumpUntil(Function() mainForm.Browser.LocationURL = server.Root & page AndAlso mainForm.Browser.Document IsNot Nothing AndAlso mainForm.Browser.Document.location.pathname = "/" & page))
         Application.DoEvents()
     End Sub
 
     <Fact>
     Public Sub TheToolbarGoesBackAndForthZoomsBlocksWindowsSavesALinkAndOffersThePagesFeed()
-        server.Add("sub/page.html", "<html><head><title>A page: with feeds</title><link rel=""alternate"" type=""application/rss+xml"" title=""Rel feed"" href=""../feed.xml"">" & _
-            "</head><body><a href=""other.html"">Other</a></body></html>")
-        server.Add("sub/other.html", "<html><head><title>Other</title></head><body>Other page</body></html>")
+        server.Files("sub/page.html") = "<html><head><title>A page: with feeds</title><link rel=""alternate"" type=""application/rss+xml"" title=""Rel feed"" href=""../feed.xml"">" & _
+            "</head><body><a href=""other.html"">Other</a></body></html>"
+        server.Files("sub/other.html") = "<html><head><title>Other</title></head><body>Other page</body></html>"
         Dim desktop As String = Aggregator.Start()
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", desktop)
         initForm.NotifyIcon.ContextMenu.MenuItems(0).PerformClick()

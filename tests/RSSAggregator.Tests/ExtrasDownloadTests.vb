@@ -4,7 +4,7 @@ Imports RSSAggregator
 Public Class ExtrasDownloadTests
     Implements IDisposable
 
-    Private ReadOnly server As New ExtrasServer
+    Private ReadOnly server As New FeedServer
     Private folder As String
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -17,15 +17,15 @@ Public Class ExtrasDownloadTests
     ''' with DownloadControl's immediate limit at 10K; extra goes into DownloadControl.
     ''' </summary>
     Private Sub StartWithPodcast(Optional ByVal extra As String = "")
-        server.Pages("small.mp3") = New Byte(2999) {}
-        server.Pages("big.mp3") = New Byte(49999) {}
+        server.Files("small.mp3") = New String("x"c, 3000)
+        server.Files("big.mp3") = New String("x"c, 50000)
         Dim items As String = ""
         For Each enclosure As String In {"small.mp3|3000", "big.mp3|50000", "gone.mp3|100"}
             Dim parts As String() = enclosure.Split("|"c)
             items &= "<item><title>" & parts(0) & "</title><link>" & server.Root & parts(0) & ".html</link><description>d</description>" & _
                 "<enclosure url=""" & server.Root & parts(0) & """ length=""" & parts(1) & """ type=""audio/mpeg""/></item>"
         Next
-        server.Add("feed.xml", "<?xml version=""1.0""?><rss version=""2.0""><channel><title>Pod</title><link>" & server.Root & "</link><description>d</description>" & items & "</channel></rss>")
+        server.Files("feed.xml") = "<?xml version=""1.0""?><rss version=""2.0""><channel><title>Pod</title><link>" & server.Root & "</link><description>d</description>" & items & "</channel></rss>"
         folder = Aggregator.Start("<DisableDoubleRunningCheck /><AlreadyAskedAboutVista /><DisableAlerts />" & _
             "<DownloadControl><State>Manual</State><ImmediateLimit>10240</ImmediateLimit><Directory>" & Path.GetTempPath() & "</Directory>" & extra & "</DownloadControl>")
         Dim channel As XmlDocumentFragment = xmlSettings.CreateDocumentFragment()
@@ -41,7 +41,7 @@ Public Class ExtrasDownloadTests
     ''' <summary>The timer polls and then the downloader runs until the missing enclosure has failed.</summary>
     Private Sub PollAndDownload()
         initForm.Timer.Interval = 100
-        Assert.True(ExtrasServer.PumpUntil(Function() Item("gone.mp3") IsNot Nothing AndAlso Item("gone.mp3").SelectSingleNode("Download") IsNot Nothing))
+        Assert.True(Aggregator.PumpUntil(Function() Item("gone.mp3") IsNot Nothing AndAlso Item("gone.mp3").SelectSingleNode("Download") IsNot Nothing))
         initForm.Timer.Enabled = False
     End Sub
 
@@ -62,7 +62,7 @@ Public Class ExtrasDownloadTests
     Public Sub NothingIsFetchedOutsideTheTimeWindowAndAllowAllDownloadsTakesTheBigOneToo()
         StartWithPodcast("<TimeLimitFrom>" & Now.AddHours(2).ToString("HH:mm") & "</TimeLimitFrom><TimeLimitTo>" & Now.AddHours(3).ToString("HH:mm") & "</TimeLimitTo>")
         initForm.Timer.Interval = 100
-        Assert.True(ExtrasServer.PumpUntil(Function() Item("gone.mp3") IsNot Nothing AndAlso initForm.DownloaderTimer.Interval = 60000))
+        Assert.True(Aggregator.PumpUntil(Function() Item("gone.mp3") IsNot Nothing AndAlso initForm.DownloaderTimer.Interval = 60000))
         initForm.Timer.Enabled = False
         Assert.Null(xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel/Items/Item/Download"))
 
@@ -72,7 +72,7 @@ Public Class ExtrasDownloadTests
         Assert.Equal("Allow only small &downloads", mainForm.mnuTDownloads.Text)
         xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom").InnerText = Now.AddHours(-1).ToString("HH:mm")
         initForm.DownloaderTimer.Interval = 100
-        Assert.True(ExtrasServer.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download") IsNot Nothing))
+        Assert.True(Aggregator.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download") IsNot Nothing))
         Assert.Equal(50000, New FileInfo(Path.Combine(folder, "big.mp3")).Length)
     End Sub
 
@@ -82,13 +82,13 @@ Public Class ExtrasDownloadTests
         PollAndDownload()
         Dim control As XmlNode = xmlSettings.DocumentElement.RemoveChild(xmlSettings.DocumentElement.SelectSingleNode("DownloadControl"))
         initForm.DownloaderTimer.Interval = 100
-        Assert.True(ExtrasServer.PumpUntil(Function() Not initForm.DownloaderTimer.Enabled))
+        Assert.True(Aggregator.PumpUntil(Function() Not initForm.DownloaderTimer.Enabled))
 
         xmlSettings.DocumentElement.AppendChild(control)
         Item("big.mp3").AppendChild(xmlSettings.CreateElement("Force"))
         initForm.Timer.Interval = 100
         initForm.Timer.Enabled = True
-        Assert.True(ExtrasServer.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download") IsNot Nothing))
+        Assert.True(Aggregator.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download") IsNot Nothing))
     End Sub
 
     Private Function Rows() As String()
@@ -127,7 +127,7 @@ Public Class ExtrasDownloadTests
         Assert.NotEqual("", xmlSettings.DocumentElement.SelectSingleNode("DownloadsWindow/FormColumn2").InnerText)
 
         initForm.DownloaderTimer.Interval = 100
-        Assert.True(ExtrasServer.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download/FullFileName") IsNot Nothing))
+        Assert.True(Aggregator.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download/FullFileName") IsNot Nothing))
         Assert.Equal(50000, New FileInfo(Path.Combine(folder, "big.mp3")).Length)
         initForm.NotifyIcon.ContextMenu.MenuItems(1).PerformClick()
         Assert.True(downloadsForm.cbHideDropped.Checked)

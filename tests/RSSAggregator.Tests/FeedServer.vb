@@ -2,7 +2,7 @@ Imports System.Net
 Imports ICSharpCode.SharpZipLib
 
 ''' <summary>
-''' Serves feed texts from 127.0.0.1 on a free port, off the UI thread, as a feed site would: each
+''' Serves feeds, pages and enclosures (as text) from 127.0.0.1 on a free port, off the UI thread, as a site would: each
 ''' answer carries an ETag and a matching If-None-Match gets 304; paths under gz/ and df/ are sent
 ''' gzip and deflate encoded; paths under auth/ need the basic credentials user/pw; anything not in
 ''' Files gets 404. Requests records "path If-None-Match" of each request.

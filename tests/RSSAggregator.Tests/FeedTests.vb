@@ -114,16 +114,6 @@ Public Class FeedTests
         all.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
     End Sub
 
-    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean)) As Boolean
-        Dim limit As Date = Now.AddSeconds(20)
-        Do Until done()
-            If Now > limit Then Return False
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return True
-    End Function
-
     <Fact>
     Public Sub AddChannelProbesTheAddressAndAddsAChannelWithTheDefaults()
         Start()
@@ -299,7 +289,7 @@ Public Class FeedTests
 
         Click(mainForm.TreeView.Nodes(0).Nodes(0))
 
-        Assert.True(PumpUntil(Function() Items(watched) <> "Alpha=New,Beta=Change"))
+        Assert.True(Aggregator.PumpUntil(Function() Items(watched) <> "Alpha=New,Beta=Change"))
         Assert.Equal(server.Root & "a.html", mainForm.Browser.LocationURL)
         Assert.Equal("Alpha=Track,Beta=Change", Items(watched))
         Assert.NotNull(watched.SelectSingleNode("New"))
@@ -395,7 +385,7 @@ Public Class FeedTests
         alertDialog.ShowAlert()
         press(alertDialog.btnShow)
         Assert.True(mainShowing)
-        Assert.True(PumpUntil(Function() mainForm.Browser.LocationURL = server.Root & "page.html"))
+        Assert.True(Aggregator.PumpUntil(Function() mainForm.Browser.LocationURL = server.Root & "page.html"))
         Assert.False(alertDialog.Visible)
     End Sub
 

@@ -48,16 +48,6 @@ Public Class WinApiTests
             "</channel></rss>"
     End Function
 
-    ''' <summary>Lets the program's own loop run until done() holds or ten seconds pass.</summary>
-    Private Shared Function WaitFor(ByVal done As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(10)
-        Do Until done() OrElse Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return done()
-    End Function
-
     ''' <summary>A channel that has read "First item" and is due at once.</summary>
     Private Sub AddLocalChannel()
         RSSAggregator.xmlSettings.DocumentElement.SelectSingleNode("Channels").InnerXml = "<Channel Title=""Local news""><xmlURL>" & feedAddress & "</xmlURL><Description>Local</Description><UpdateFrequency>1</UpdateFrequency><UpdateUnit>Hours</UpdateUnit><ShowBalloons>1</ShowBalloons><UseProxy>0</UseProxy>" &
@@ -71,7 +61,7 @@ Public Class WinApiTests
         Environment.SetEnvironmentVariable("WINAPI_PIPE_DIR", folder)
         Dim subscribe As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RSSSubscribe.exe") & """ FEED " & feedAddress.Replace("http:", "feed:")) With {.UseShellExecute = False})
         Try
-            Assert.True(WaitFor(Function() File.Exists(Path.Combine(folder, "CITARSSAggregator"))))
+            Assert.True(Aggregator.PumpUntil(Function() File.Exists(Path.Combine(folder, "CITARSSAggregator")), 10))
             RSSAggregator.initForm.NotifyIcon.ContextMenu.MenuItems(0).PerformClick()
             Dim offered As String = Nothing
             Aggregator.WhileAnswering(Sub(shown)
@@ -111,11 +101,11 @@ Public Class WinApiTests
         Dim lefts As New List(Of Integer)
 
         RSSAggregator.initForm.Timer.Interval = 100
-        WaitFor(Function()
-                    If RSSAggregator.alertDialog Is Nothing OrElse Not RSSAggregator.alertDialog.Visible Then Return False
-                    lefts.Add(RSSAggregator.alertDialog.Left)
-                    Return Not RSSAggregator.alertDialog.dspTimer.Enabled
-                End Function)
+        Aggregator.PumpUntil(Function()
+                                 If RSSAggregator.alertDialog Is Nothing OrElse Not RSSAggregator.alertDialog.Visible Then Return False
+                                 lefts.Add(RSSAggregator.alertDialog.Left)
+                                 Return Not RSSAggregator.alertDialog.dspTimer.Enabled
+                             End Function, 10)
 
         Assert.Contains("<Title>Second item</Title>", File.ReadAllText(Path.Combine(folder, RSSAggregator.settingsFileName)))
         With RSSAggregator.alertDialog
