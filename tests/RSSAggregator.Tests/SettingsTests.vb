@@ -219,16 +219,8 @@ Public Class SettingsTests
     Public Sub ChangedChannelUrlIsProbedThroughTheProxyItNeeds()
         ' A local feed; the channel needs the proxy (UseProxy 0), which SetProxy then selects for
         ' the whole process.
-        Dim port As Integer = FreePort()
-        Dim listener As New Net.HttpListener()
-        listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
-        listener.Start()
-        listener.BeginGetContext(Sub(ar)
-                                     Dim ctx As Net.HttpListenerContext = listener.EndGetContext(ar)
-                                     Dim body As Byte() = Text.Encoding.UTF8.GetBytes("<rss version=""2.0""><channel><title>Local feed</title><link>http://127.0.0.1/</link></channel></rss>")
-                                     ctx.Response.OutputStream.Write(body, 0, body.Length)
-                                     ctx.Response.Close()
-                                 End Sub, Nothing)
+        Dim server As New FeedServer
+        server.Files("feed.xml") = "<rss version=""2.0""><channel><title>Local feed</title><link>http://127.0.0.1/</link></channel></rss>"
         Dim f As frmSettings = OpenSettings(2)
         xmlSettings.DocumentElement.SelectSingleNode("EncryptionOption").InnerText = "2"
         xmlSettings.DocumentElement.SelectSingleNode("Proxy/Use").InnerText = "3"
@@ -236,13 +228,13 @@ Public Class SettingsTests
         xmlSettings.DocumentElement.SelectSingleNode("Proxy/Port").InnerText = CStr(FreePort())
         Net.WebRequest.DefaultWebProxy = Nothing
         Try
-            f.txtRSSSource.Text = "http://127.0.0.1:" & port & "/feed.xml"
+            f.txtRSSSource.Text = server.Root & "feed.xml"
             Assert.True(f.UpdateChannelSettings())
             Assert.Equal("Local feed", Setting("Channels/Channel/@Title"))
             Assert.IsType(Of Net.WebProxy)(Net.WebRequest.DefaultWebProxy)
         Finally
             Net.WebRequest.DefaultWebProxy = Nothing
-            listener.Close()
+            server.Dispose()
             f.Close()
         End Try
     End Sub

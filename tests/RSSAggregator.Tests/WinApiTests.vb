@@ -8,38 +8,13 @@
 Public Class WinApiTests
     Implements IDisposable
 
-    Private ReadOnly server As New Net.HttpListener
-    Private ReadOnly feedAddress As String
-    Private feedText As String
-
-    Public Sub New()
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
-        feedAddress = "http://127.0.0.1:" & port & "/feed.xml"
-        server.Prefixes.Add("http://127.0.0.1:" & port & "/")
-        server.Start()
-        server.BeginGetContext(AddressOf Serve, Nothing)
-    End Sub
+    Private ReadOnly server As New FeedServer
+    Private ReadOnly feedAddress As String = server.Root & "feed.xml"
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Aggregator.Stop()
-        server.Close()
+        server.Dispose()
         Environment.SetEnvironmentVariable("WINAPI_PIPE_DIR", Nothing)
-    End Sub
-
-    Private Sub Serve(ByVal request As IAsyncResult)
-        Try
-            Dim context As Net.HttpListenerContext = server.EndGetContext(request)
-            server.BeginGetContext(AddressOf Serve, Nothing)
-            Dim body As Byte() = Text.Encoding.UTF8.GetBytes(feedText)
-            context.Response.ContentType = "text/xml"
-            context.Response.ContentLength64 = body.Length
-            context.Response.OutputStream.Write(body, 0, body.Length)
-            context.Response.Close()
-        Catch ex As Exception
-        End Try
     End Sub
 
     Private Shared Function Rss(ByVal ParamArray titles() As String) As String
@@ -56,7 +31,7 @@ Public Class WinApiTests
 
     <Fact>
     Public Sub AddChannelTakesTheAddressRSSSubscribeHandsOverThePipe()
-        feedText = Rss("First item")
+        server.Files("feed.xml") = Rss("First item")
         Dim folder As String = Aggregator.Start()
         Environment.SetEnvironmentVariable("WINAPI_PIPE_DIR", folder)
         Dim subscribe As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RSSSubscribe.exe") & """ FEED " & feedAddress.Replace("http:", "feed:")) With {.UseShellExecute = False})
@@ -95,7 +70,7 @@ Public Class WinApiTests
 
     <Fact>
     Public Sub TimerPollsTheNewItemIntoTheSettingsAndItsAlertSlidesIn()
-        feedText = Rss("Second item", "First item")
+        server.Files("feed.xml") = Rss("Second item", "First item")
         Dim folder As String = Aggregator.Start()
         AddLocalChannel()
         Dim lefts As New List(Of Integer)
