@@ -134,6 +134,7 @@ Public Class Main
         Dim writr As New StreamWriter(StreamOut, System.Text.Encoding.ASCII)
         writr.WriteLine(content)
         writr.Close()
+        feedPageWritten = True
 
     End Sub
 

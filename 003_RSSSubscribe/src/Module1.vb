@@ -824,7 +824,8 @@ Module Module1
         Loop
 
         myStreamReader = New StreamReader(myHTTPWebResponse.GetResponseStream())
-        Return myStreamReader.ReadToEnd()
+        GetPageText = myStreamReader.ReadToEnd()
+        myHTTPWebResponse.Close()
     End Function
 
     Private Sub HandleThreadException(ByVal Sender As Object, ByVal e As ThreadExceptionEventArgs)

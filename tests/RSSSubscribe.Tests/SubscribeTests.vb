@@ -39,7 +39,10 @@ Public Class SubscribeTests
     <Fact>
     Public Sub FileShowsTitleAndFeedAddress()
         Using ui As New Ui, site As New Pages
-            site.Page("/") = "<html><head><link rel=""alternate"" type=""application/rss+xml"" href=""" & site.Address & "one.rdf""></head></html>"
+            ' The home page lists two feeds: each is fetched and the one whose title matches is taken.
+            site.Page("/") = "<html><head><link rel=""alternate"" type=""application/rss+xml"" href=""" & site.Address & "other.rss"">" & _
+                             "<link rel=""alternate"" type=""application/rss+xml"" href=""" & site.Address & "one.rdf""></head></html>"
+            site.Page("/other.rss") = "<rss version=""2.0""><channel><title>Other</title></channel></rss>"
             Dim feeds(,) As String = { _
                 {"<rss version=""2.0"" xmlns:atom=""http://www.w3.org/2005/Atom""><channel><title>Two</title><link>http://two.example/</link>" & _
                  "<atom:link rel=""self"" href=""" & site.Address & "two.rss""/></channel></rss>", "RSS feed: 'Two'", "two.rss"}, _
@@ -47,6 +50,7 @@ Public Class SubscribeTests
                  "<channel><title>One</title><link>" & site.Address & "</link></channel></rdf:RDF>", "RSS feed: 'One'", "one.rdf"}, _
                 {"<feed xmlns=""http://www.w3.org/2005/Atom""><title>Three</title><link rel=""self"" href=""" & site.Address & "three.xml""/></feed>", _
                  "Atom feed: 'Three'", "three.xml"}}
+            site.Page("/one.rdf") = feeds(1, 0)
             For i As Integer = 0 To 2
                 Dim feedFile As String = Path.Combine(ui.Home, "feed" & i & ".rss")
                 File.WriteAllText(feedFile, feeds(i, 0))
@@ -89,7 +93,7 @@ Public Class SubscribeTests
 
     <Fact>
     Public Sub NotepadAboutAndExitDeletingTempFiles()
-        Using ui As New Ui
+        Using ui As New Ui, site As New Pages
             Dim feedFile As String = Path.Combine(ui.Home, "five.rss")
             File.WriteAllText(feedFile, "<rss version=""2.0"" xmlns:atom=""http://www.w3.org/2005/Atom""><channel><title>Five</title>" & _
                               "<atom:link rel=""self"" href=""http://127.0.0.1:9/five.rss""/></channel></rss>")
@@ -103,6 +107,17 @@ Public Class SubscribeTests
             Ui.Click("^Exit$")
             Assert.True(program.WaitForExit(15000))
             Assert.Empty(Directory.GetFiles(ui.Home, "five.rss.xml", SearchOption.AllDirectories))
+
+            ' A feed link's page is fetched at the first click only (a fetch after that fails), and each
+            ' click opens it in a Notepad of its own.
+            site.Page("/six.rss") = "<rss version=""2.0""><channel><title>Six</title></channel></rss>"
+            ui.Start("FEED", "feed:" & site.Address & "six.rss")
+            For i As Integer = 1 To 3
+                Ui.Click("^Show page in Notepad$")
+                Assert.NotEqual("", Ui.Window("^Feed.xml - Notepad$"))
+                Ui.Hide("^Feed.xml - Notepad$")
+                site.Page.Clear()
+            Next
         End Using
     End Sub
 

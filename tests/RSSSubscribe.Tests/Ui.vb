@@ -45,6 +45,11 @@ Friend Class Ui
         Xdotool("mousemove --window " & found & " 5 5 click 1")
     End Sub
 
+    ' Takes the visible windows whose text matches pattern off the screen, uncovering what lies below.
+    Public Shared Sub Hide(ByVal pattern As String)
+        Xdotool("search --onlyvisible --name """ & pattern & """ windowunmap %@")
+    End Sub
+
     Private Shared Function Xdotool(ByVal args As String) As String
         Dim info As New ProcessStartInfo("xdotool", args)
         info.UseShellExecute = False
@@ -121,6 +126,9 @@ Friend Class Pages
             body = ""
         End If
         Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(body)
+        ' With its length given, as a file server sends it, the reply is not chunked: under Mono its
+        ' connection is handed back only when the reply is closed.
+        context.Response.ContentLength64 = bytes.Length
         context.Response.OutputStream.Write(bytes, 0, bytes.Length)
         context.Response.Close()
     End Sub
