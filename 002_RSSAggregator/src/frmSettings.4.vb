@@ -42,17 +42,17 @@ Partial Public Class frmSettings
 
         UpdateFrequencyMinutes = 0
         ' Example: 2 with "Hours" gives 120 minutes. An unrecognised unit leaves 0, which fails
-        ' whichever minimum applies.
+        ' whichever minimum applies. The period is the one the box shows, which is what is saved.
         sDuration = dupdUnits.Text
         Select Case sDuration
             Case "Minutes"
-                UpdateFrequencyMinutes = nudFrequency.Value
+                UpdateFrequencyMinutes = Val(nudFrequency.Text)
             Case "Hours"
-                UpdateFrequencyMinutes = nudFrequency.Value * 60
+                UpdateFrequencyMinutes = Val(nudFrequency.Text) * 60
             Case "Days"
-                UpdateFrequencyMinutes = nudFrequency.Value * 60 * 24
+                UpdateFrequencyMinutes = Val(nudFrequency.Text) * 60 * 24
             Case "Weeks"
-                UpdateFrequencyMinutes = nudFrequency.Value * 60 * 24 * 7
+                UpdateFrequencyMinutes = Val(nudFrequency.Text) * 60 * 24 * 7
         End Select
 
         ' With no provider-requested interval the floor is 60 minutes. Otherwise the provider's

@@ -868,18 +868,18 @@ Partial Public Class frmSettings
         Next
     End Sub
 
-    Private Sub rbProxy_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbNoProxy.CheckedChanged, rbUseIE.CheckedChanged, rbUseSettings.CheckedChanged, rbNoAuth.CheckedChanged
+    Private Sub rbProxy_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbNoProxy.CheckedChanged, rbUseIE.CheckedChanged, rbUseSettings.CheckedChanged, rbNoAuth.CheckedChanged, rbWindowsAuth.CheckedChanged, rbUseProvided.CheckedChanged
         ' SetProxy reads the address, port, by-pass and authentication only for the settings on the
-        ' right (Use 3), and the id and password only where authentication is needed.
+        ' right (Use 3), and the id and password only for the provided credentials (authentication 3).
         capProxyAddress.Enabled = rbUseSettings.Checked
         txtProxyAddress.Enabled = rbUseSettings.Checked
         capProxyPort.Enabled = rbUseSettings.Checked
         txtProxyPort.Enabled = rbUseSettings.Checked
         cbByPassProxy.Enabled = rbUseSettings.Checked
         grpProxyAuth.Enabled = rbUseSettings.Checked
-        capProxyUserId.Enabled = Not rbNoAuth.Checked
-        txtProxyUserId.Enabled = Not rbNoAuth.Checked
-        capProxyPassword.Enabled = Not rbNoAuth.Checked
-        txtProxyPassword.Enabled = Not rbNoAuth.Checked
+        capProxyUserId.Enabled = rbUseProvided.Checked
+        txtProxyUserId.Enabled = rbUseProvided.Checked
+        capProxyPassword.Enabled = rbUseProvided.Checked
+        txtProxyPassword.Enabled = rbUseProvided.Checked
     End Sub
 End Class

@@ -18,7 +18,8 @@ Public Class SettingsTests
         xmlSettings.DocumentElement.AppendChild(frag)
         frag.InnerXml = "<Channel Title=""One""><xmlURL>http://127.0.0.1:9/one.xml</xmlURL><UpdateFrequency>2</UpdateFrequency><UpdateUnit>Hours</UpdateUnit>" & _
             "<ShowBalloons>1</ShowBalloons><UseProxy>0</UseProxy><LastRead>2026-01-01T10:00:00</LastRead><UserId>me</UserId><Password>secret</Password></Channel>" & _
-            "<Channel Title=""Two""><xmlURL>http://127.0.0.1:9/two.xml</xmlURL><UpdateFrequency>1</UpdateFrequency><UpdateUnit>Days</UpdateUnit><ShowBalloons>1</ShowBalloons><UseProxy>0</UseProxy></Channel>"
+            "<Channel Title=""Two""><xmlURL>http://127.0.0.1:9/two.xml</xmlURL><UpdateFrequency>90</UpdateFrequency><UpdateUnit>Hours</UpdateUnit><ShowBalloons>1</ShowBalloons><UseProxy>0</UseProxy>" & _
+            "<LastRead>2026-01-01T10:00:00</LastRead></Channel>"
         xmlSettings.DocumentElement.SelectSingleNode("Channels").AppendChild(frag)
         Dim f As New frmSettings()
         f.Show()
@@ -114,7 +115,11 @@ Public Class SettingsTests
         f.txtProxyAddress.Text = "http://127.0.0.1"
         f.txtProxyPort.Text = "3128"
         f.cbByPassProxy.Checked = False
+        ' The id and password are for the provided credentials only.
+        f.rbWindowsAuth.Checked = True
+        Assert.False(f.txtProxyUserId.Enabled)
         f.rbUseProvided.Checked = True
+        Assert.True(f.txtProxyPassword.Enabled)
         f.txtProxyUserId.Text = "pxuser"
         f.txtProxyPassword.Text = "pxpass"
         f.btnSaveExit3.PerformClick()
@@ -185,12 +190,13 @@ Public Class SettingsTests
     <Fact>
     Public Sub ChannelPeriodInMinutesMovesCheckDueByMinutes()
         Dim f As frmSettings = OpenSettings(2)
-        ' Option 2 stores the channel's password without a warning box.
-        xmlSettings.DocumentElement.SelectSingleNode("EncryptionOption").InnerText = "2"
-        f.nudFrequency.Value = 90
+        ' The second channel's period (90) is checked as its box shows it, though under Mono the
+        ' box's Value still holds the first channel's (2).
+        f.ChannelList.SelectedIndex = 1
         f.dupdUnits.SelectedIndex = 0
-        f.btnSaveExit.PerformClick()
-        Assert.Equal("Minutes", Setting("Channels/Channel/UpdateUnit"))
+        Aggregator.WhileAnswering(Sub(shown) If shown.Text = "Update interval problem" Then shown.DialogResult = DialogResult.OK,
+                                  Sub() f.btnSaveExit.PerformClick())
+        Assert.Equal("Minutes", Setting("Channels/Channel[2]/UpdateUnit"))
         Assert.Equal("2026-01-01T11:30:00", Saved.SelectSingleNode("//Channel/CheckDue").InnerText)
     End Sub
 
