@@ -116,7 +116,7 @@ Partial Public Class Main
             End If
             ' Sizes over 400 high or 144 wide only warn. Answering Yes keeps the value and
             ' validation carries on.
-            If CInt(txtImgHeight.Text.Trim) > 400 Then
+            If CDbl(txtImgHeight.Text.Trim) > 400 Then
                 If MessageBox.Show("The image height should be 400 or less.  Most aggregators will cope with larger images, however." & vbCrLf & "Do you want to continue with the current size?", "Channel error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = DialogResult.No Then
                     ActivateTextBox(txtImgHeight)
                     Return False
@@ -133,7 +133,7 @@ Partial Public Class Main
                 ActivateTextBox(txtImgWidth)
                 Return False
             End If
-            If CInt(txtImgWidth.Text.Trim) > 144 Then
+            If CDbl(txtImgWidth.Text.Trim) > 144 Then
                 If MessageBox.Show("The image width should be 144 or less.  Most aggregators will cope with larger images, however." & vbCrLf & "Do you want to continue with the current size?", "Channel error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = DialogResult.No Then
                     ActivateTextBox(txtImgWidth)
                     Return False
