@@ -55,11 +55,12 @@ Partial Public Class Main
         Try
             ' Creates or overwrites the file. With Encoding.UTF8 the writer emits a UTF-8 byte
             ' order mark.
-            Dim xmlWriter As New XmlTextWriter(strCurrentFileName, Encoding.UTF8)
+            Using xmlWriter As New XmlTextWriter(strCurrentFileName, Encoding.UTF8)
 
-            xmlWriter.Formatting = Formatting.Indented
-            xmlDocument.Save(xmlWriter)
-            xmlWriter.Close()
+                xmlWriter.Formatting = Formatting.Indented
+                xmlDocument.Save(xmlWriter)
+                xmlWriter.Close()
+            End Using
 
             'Set the flag to show it's been saved
             blnChannelDirty = False
