@@ -94,8 +94,8 @@ Public Class frmAddWeather
             Exit Sub
         End If
 
-        ' Spaces become %20 so a multi-word city stays one query value.
-        If Not GetWeatherXML("http://xoap.weather.com/search/search?where=" & txtCityName.Text.Trim.Replace(" ", "%20")) Then
+        ' The value is percent-encoded, so spaces become %20 and a multi-word city stays one query value.
+        If Not GetWeatherXML("http://xoap.weather.com/search/search?where=" & Uri.EscapeDataString(txtCityName.Text.Trim)) Then
             MessageBox.Show("Problem looking up the city/zip code you specified." & Chr(13) & Chr(10) & _
                             "Problem is: " & weatherXMLProblem, _
                             "Lookup Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
