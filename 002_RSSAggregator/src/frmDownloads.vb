@@ -262,7 +262,7 @@ Public Class frmDownloads
                         Return "Queued for downloading"
                     ElseIf allowAutomaticDownloads OrElse _
                         (ItemNode.SelectSingleNode("Enclosure").Attributes.GetNamedItem("Size").InnerText <> "" AndAlso _
-                        CInt(ItemNode.SelectSingleNode("Enclosure").Attributes.GetNamedItem("Size").InnerText) < immediateLimit) Then
+                        CLng(ItemNode.SelectSingleNode("Enclosure").Attributes.GetNamedItem("Size").InnerText) < immediateLimit) Then
 
                         'Item will be automatically downloaded - check if within time limit...
                         If xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom") Is Nothing OrElse WithinTimeLimit() Then
@@ -278,8 +278,12 @@ Public Class frmDownloads
                             ' Bytes are shown in whole kilobytes, rounded to nearest: 1,572,864
                             ' bytes / 1024 = 1536, shown as "1,536K"; 1,500 bytes gives 1.46,
                             ' shown as "1K".
-                            Return Format(CInt(CLng(ItemNode.SelectSingleNode("Enclosure").Attributes.GetNamedItem("Size").InnerText) / 1024), "#,##0") & _
-                            "K due for downloading after " & xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom").InnerText
+                            If ItemNode.SelectSingleNode("Enclosure").Attributes.GetNamedItem("Size").InnerText <> "" Then
+                                Return Format(CInt(CLng(ItemNode.SelectSingleNode("Enclosure").Attributes.GetNamedItem("Size").InnerText) / 1024), "#,##0") & _
+                                "K due for downloading after " & xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom").InnerText
+                            Else
+                                Return "Download of unknown size due after " & xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom").InnerText
+                            End If
                         End If
 
                     Else
@@ -479,12 +483,12 @@ Public Class frmDownloads
                                 NewNode.RemoveChild(NewNode.SelectSingleNode("FileName"))
                             Catch ex As Exception
                             End Try
-                            ' Problem may be absent, and the Try lets its removal be skipped.
-                            Try
-                                NewNode.RemoveChild(NewNode.SelectSingleNode("Problem"))
-                            Catch ex As Exception
-                            End Try
                         End If
+                        ' Problem may be absent, and the Try lets its removal be skipped.
+                        Try
+                            NewNode.RemoveChild(NewNode.SelectSingleNode("Problem"))
+                        Catch ex As Exception
+                        End Try
                     End If
 
                     'Add marker node...
@@ -675,6 +679,9 @@ Public Class frmDownloads
                         If DownloadedFile.Extension <> "" Then
                             .DefaultExt = DownloadedFile.Extension
                             .AddExtension = True
+                        Else
+                            .DefaultExt = ""
+                            .AddExtension = False
                         End If
                         .InitialDirectory = DownloadedFile.DirectoryName
                         .FileName = DownloadedFile.Name
