@@ -25,6 +25,7 @@ Partial Public Class frmMain
         ' UTF-8 here must match the charset in the meta tag below, or the degree signs and ® come
         ' out garbled.
         streamWriter = New StreamWriter(fileStream, Encoding.UTF8)
+        Try
 		
         streamWriter.WriteLine("<!DOCTYPE html PUBLIC ""-//W3C//DTD XHTML 1.0 Transitional//EN"" ""http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd"">")
 		streamWriter.WriteLine("<html xmlns=""http://www.w3.org/1999/xhtml"" xml:lang=""en"">")
@@ -176,7 +177,7 @@ Partial Public Class frmMain
             Else
                 ' Visibility keeps one decimal. Example: 10 miles gives 16.09344, shown as 16.1
                 ' km.
-                streamWriter.WriteLine("            <p>Visibility: " & Format(CLng(GetWeatherNode(xmlLocation, "cc/vis")) * 1.609344, "#0.#") & " km</p>")
+                streamWriter.WriteLine("            <p>Visibility: " & Format(CDbl(GetWeatherNode(xmlLocation, "cc/vis")) * 1.609344, "#0.#") & " km</p>")
             End If
         End If
 		
@@ -355,7 +356,9 @@ Partial Public Class frmMain
 		
         ' Closing flushes the writer and releases the FileStream. This must happen before the page
         ' is opened, or the browser can read a partial or locked file.
-        streamWriter.Close()
+        Finally
+            streamWriter.Close()
+        End Try
 		
         If useExternalBrowser Then
             Try
