@@ -175,6 +175,7 @@ Partial Public Class frmMain
 
         ' Display the add form
         addChannel.ShowDialog()
+        addChannel.Dispose()
         If MainTab.SelectedIndex = 0 Then
             RefreshTreeView(TreeView, True)
         ElseIf MainTab.SelectedIndex = 1 Then
@@ -522,9 +523,9 @@ Partial Public Class frmMain
         ElseIf xmlSubNode.SelectSingleNode("TreeView").InnerText = "Category" Then
             ' Set the tab to CATEGORY
             MainTab.SelectedIndex = 1
-            RefreshTreeView(TreeView, False)
+            RefreshCatTreeView(CatTreeView, False)
         ElseIf xmlSubNode.SelectSingleNode("TreeView").InnerText = "Weather" Then
-            RefreshWeatherTreeView(TreeView)
+            RefreshWeatherTreeView(WeatherTreeView)
             MainTab.SelectedIndex = 2
         Else
             ' Set the tab to MAIN as default
