@@ -180,7 +180,7 @@ Partial Public Class frmMain
     Public Shared Function _controlfp(ByVal IN_New As Integer, ByVal IN_Mask As Integer) As Integer
     End Function
 
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Long) As Integer
+    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Integer) As Integer
 
     ''' <summary>
     ''' Handle returned by SetWindowsHookEx. It is Shared, so all instances of the form share one

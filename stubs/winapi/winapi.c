@@ -311,7 +311,7 @@ int CallNextHookEx(int hook, int code, int wParam, void *lParam)
     return 0;
 }
 
-short GetAsyncKeyState(int64_t key)
+int GetAsyncKeyState(int key)
 {
     return 0;
 }
