@@ -20,6 +20,11 @@ Public Class frmNewsFlash
     ''' </summary>
     Private Const HWND_TOPMOST As Integer = -1
     ''' <summary>
+    ''' Keep the current size and position when changing the z-order.
+    ''' </summary>
+    Private Const SWP_NOSIZE As Integer = &H1
+    Private Const SWP_NOMOVE As Integer = &H2
+    ''' <summary>
     ''' Shows the window at its current size and position without activating it.
     ''' </summary>
     Private Const SHOW_OPENNOACTIVATE As Integer = 4
@@ -78,7 +83,7 @@ Public Class frmNewsFlash
             Me.Left = Screen.GetBounds(Me).Left - Me.Width
             Me.Top = Screen.GetBounds(Me).Top - Me.Height
             ShowWindow(Me.Handle, SHOW_OPENNOACTIVATE)
-            SetWindowPos(Me.Handle, HWND_TOPMOST, 0, 0, 0, 0, 0)
+            SetWindowPos(Me.Handle, HWND_TOPMOST, 0, 0, 0, 0, SWP_NOMOVE Or SWP_NOSIZE)
             Me.Hide()
             Me.ShowInTaskbar = False
             firstAlert = False
@@ -89,6 +94,7 @@ Public Class frmNewsFlash
                 ShowWindow(Me.Handle, SHOW_OPENNOACTIVATE)
                 ' 50 steps at the 10 ms timer interval, so the slide takes at least half a second.
                 ticks2Go = 50
+                activateMainAfterReveal = False
                 dspTimer.Enabled = True
             Else
                 alertShowing = False
@@ -139,6 +145,7 @@ Public Class frmNewsFlash
         If GetNextAlert(True) Then
             Me.Visible = True
             ticks2Go = 50
+            activateMainAfterReveal = False
             dspTimer.Enabled = True
         Else
             alertShowing = False
@@ -576,10 +583,13 @@ FlagItemDone:
         btnTrack.ForeColor = Me.ForeColor
         Try
             ' The setting is a percentage, e.g. 85 becomes 0.85. If it can't be read the previous
-            ' opacity stays, and the designer's starting opacity is 0.
+            ' opacity stays, or the window is made fully opaque when no opacity was set yet.
             Me.Opacity = CType(xmlSettings.DocumentElement.SelectSingleNode(DisplayType).SelectSingleNode("Opacity").InnerText, Integer) / 100
         Catch eX As Exception
             'Lousy settings file...
+            If Me.Opacity = 0 Then
+                Me.Opacity = 1
+            End If
         End Try
 
         'If this is the first alert and the OS is Vista or above, then switch to a tool window border,
