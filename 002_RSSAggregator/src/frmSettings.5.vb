@@ -43,6 +43,7 @@ Partial Public Class frmSettings
                     End If
                     sLine = objStream.ReadLine
                 End While
+                objStream.Close()
                 If sURL <> "" Then
                     Me.txtRSSSource.Text = sURL
                 Else
@@ -201,7 +202,7 @@ Partial Public Class frmSettings
 
                         ' "Auto" means download all, any other State means manual, and a missing
                         ' DownloadControl node means none.
-                        If (Not .SelectSingleNode("State").InnerText Is Nothing) AndAlso (.SelectSingleNode("State").InnerText = "Auto") Then
+                        If (Not .SelectSingleNode("State") Is Nothing) AndAlso (.SelectSingleNode("State").InnerText = "Auto") Then
                             rbDownloadNone.Checked = False
                             rbDownloadAll.Checked = True
                         Else
