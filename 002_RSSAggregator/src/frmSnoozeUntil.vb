@@ -85,8 +85,6 @@ Partial Public Class frmSnoozeUntil
             snoozeUntil = Now().AddMinutes(nupdSnoozeMinutes.Value)
         End If
 
-        Dim myAssembly As System.Reflection.Assembly = GetType(frmMain).Assembly
-        Dim RSSOff As New Icon(myAssembly.GetManifestResourceStream("RSSAggregator.RSSOff.ico"))
         ' The off icon and tooltip show the user that alerts are paused.
         initForm.NotifyIcon.Icon = initForm.RSSOffIcon
         initForm.NotifyIcon.Text = "RSS Aggregator is snoozing"
