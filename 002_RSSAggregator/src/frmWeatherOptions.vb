@@ -151,9 +151,11 @@ Public Class frmWeatherOptions
             If Not xmlLocation.SelectSingleNode("AlertChanges") Is Nothing Then xmlLocation.RemoveChild(xmlLocation.SelectSingleNode("AlertChanges"))
         End If
         ' Finally, the times (on or after) to update the information
-        For Each xmlOldNode In xmlLocation.SelectNodes("AutoUpdate")
+        xmlOldNode = xmlLocation.SelectSingleNode("AutoUpdate")
+        Do While Not xmlOldNode Is Nothing
             xmlLocation.RemoveChild(xmlOldNode)
-        Next
+            xmlOldNode = xmlLocation.SelectSingleNode("AutoUpdate")
+        Loop
         ctlControl = cbA0
         For intCounter = 0 To 23
             cbCurrentBox = CType(ctlControl, CheckBox)
