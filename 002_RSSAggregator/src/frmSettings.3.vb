@@ -74,7 +74,7 @@ Partial Public Class frmSettings
             End If
             ' Any State other than exactly "Auto", including a different case, selects manual
             ' download.
-            If Not xmnDownload.SelectSingleNode("State").InnerText Is Nothing AndAlso xmnDownload.SelectSingleNode("State").InnerText = "Auto" Then
+            If Not xmnDownload.SelectSingleNode("State") Is Nothing AndAlso xmnDownload.SelectSingleNode("State").InnerText = "Auto" Then
                 rbDownloadNone.Checked = False
                 rbDownloadAll.Checked = True
             Else
