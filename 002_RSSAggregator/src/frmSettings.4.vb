@@ -581,9 +581,9 @@ StartChannelXMLAlteration:
             End If
 
             ' All old phrases are replaced wholesale by the current box contents.
-            For Each nodOldFlash As XmlNode In .SelectNodes("FlashPhrase")
-                .RemoveChild(nodOldFlash)
-            Next
+            Do While Not .SelectSingleNode("FlashPhrase") Is Nothing
+                .RemoveChild(.SelectSingleNode("FlashPhrase"))
+            Loop
 
             strLine = txtFlash.Text
             ' A remainder that is only whitespace ends the loop. Blank lines are skipped, but
@@ -615,9 +615,9 @@ StartChannelXMLAlteration:
             Loop
 
             ' Advert match
-            For Each nodOldAdvert As XmlNode In .SelectNodes("AdvertMatch")
-                .RemoveChild(nodOldAdvert)
-            Next
+            Do While Not .SelectSingleNode("AdvertMatch") Is Nothing
+                .RemoveChild(.SelectSingleNode("AdvertMatch"))
+            Loop
 
             ' Same splitting rules as the flash phrases, writing AdvertMatch elements instead.
             strLine = txtAdvert.Text
