@@ -3819,7 +3819,7 @@ GoToFinishUp:
                 If Not .SelectSingleNode("Force") Is Nothing Then
                     Return True
                 ElseIf allowAutomaticDownloads OrElse .SelectSingleNode("Enclosure").Attributes("Size").InnerText <> "" _
-                AndAlso CType(.SelectSingleNode("Enclosure").Attributes("Size").InnerText, Integer) < ImmediateLimit Then
+                AndAlso CType(.SelectSingleNode("Enclosure").Attributes("Size").InnerText, Long) < ImmediateLimit Then
                     ' We can queue this item if we are either in the right time window or not using it.
                     If xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom") Is Nothing _
                     OrElse WithinTimeLimit() Then

@@ -818,7 +818,7 @@ afterScreenSaver:
                         If Not theItemFromPerspective.SelectSingleNode("Force") Is Nothing Then
                             ' Force - download no matter what
                             DownloadFile(theChannel, chiItem, alertDownloadDirectory, strBitTorrentCommand)
-                        ElseIf allowAutomaticDownloads OrElse (theItemFromPerspective.SelectSingleNode("Enclosure").Attributes("Size").InnerText <> "" AndAlso CInt(theItemFromPerspective.SelectSingleNode("Enclosure").Attributes("Size").InnerText) < autoDownloadLimit) Then
+                        ElseIf allowAutomaticDownloads OrElse (theItemFromPerspective.SelectSingleNode("Enclosure").Attributes("Size").InnerText <> "" AndAlso CLng(theItemFromPerspective.SelectSingleNode("Enclosure").Attributes("Size").InnerText) < autoDownloadLimit) Then
                             ' We can always download
                             ' File is of a size that we can download
 
