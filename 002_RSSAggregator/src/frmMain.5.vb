@@ -528,11 +528,11 @@ Partial Public Class frmMain
                 Try : SubNode.RemoveChild(SubNode.SelectSingleNode("FileName"))
                 Catch exp As Exception
                 End Try
-                ' The same applies to Problem, which is only present after a failed download.
-                Try : SubNode.RemoveChild(SubNode.SelectSingleNode("Problem"))
-                Catch exp As Exception
-                End Try
             End If
+            ' The same applies to Problem, which is only present after a failed download.
+            Try : SubNode.RemoveChild(SubNode.SelectSingleNode("Problem"))
+            Catch exp As Exception
+            End Try
         End If
 
         'create node first so that if there is a failure the Drop section won't be present
