@@ -141,6 +141,7 @@ Partial Public Class frmMain
 
         addChannel = New frmAddChannel
         addChannel.ShowDialog()
+        addChannel.Dispose()
         ' Index 0 is the main tree and 1 the category tree. The weather tab is not refreshed after
         ' adding a feed.
         If MainTab.SelectedIndex = 0 Then

@@ -347,6 +347,7 @@ Partial Public Class frmMain
         ' returned.
         addChannel = New frmAddChannel
         addChannel.ShowDialog()
+        addChannel.Dispose()
         If MainTab.SelectedIndex = 0 Then
             RefreshTreeView(TreeView, True)
         Else
