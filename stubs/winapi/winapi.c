@@ -288,7 +288,7 @@ int ShowWindow(void *hwnd, int cmdShow)
 }
 
 /* Only the z-order is acted on: HWND_TOPMOST and HWND_NOTOPMOST set Form.TopMost. */
-int SetWindowPos(void *hwnd, int insertAfter, int x, int y, int cx, int64_t cy, int flags)
+int SetWindowPos(void *hwnd, int insertAfter, int x, int y, int cx, int cy, int flags)
 {
     if (insertAfter != HWND_TOPMOST && insertAfter != HWND_NOTOPMOST) return 1;
     return set_on_control(hwnd, "Form", "set_TopMost", insertAfter == HWND_TOPMOST);
