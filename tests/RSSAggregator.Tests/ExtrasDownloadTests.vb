@@ -13,14 +13,15 @@ Public Class ExtrasDownloadTests
     End Sub
 
     ''' <summary>
-    ''' A feed whose three enclosures are small (3000 bytes), big (50000) and missing on the server,
-    ''' with DownloadControl's immediate limit at 10K; extra goes into DownloadControl.
+    ''' A feed whose four enclosures are small (3000 bytes), big (50000), missing on the server and
+    ''' huge (3 GB, not served), with DownloadControl's immediate limit at 10K; extra goes into
+    ''' DownloadControl.
     ''' </summary>
     Private Sub StartWithPodcast(Optional ByVal extra As String = "")
         server.Files("small.mp3") = New String("x"c, 3000)
         server.Files("big.mp3") = New String("x"c, 50000)
         Dim items As String = ""
-        For Each enclosure As String In {"small.mp3|3000", "big.mp3|50000", "gone.mp3|100"}
+        For Each enclosure As String In {"small.mp3|3000", "big.mp3|50000", "gone.mp3|100", "huge.mp3|3000000000"}
             Dim parts As String() = enclosure.Split("|"c)
             items &= "<item><title>" & parts(0) & "</title><link>" & server.Root & parts(0) & ".html</link><description>d</description>" & _
                 "<enclosure url=""" & server.Root & parts(0) & """ length=""" & parts(1) & """ type=""audio/mpeg""/></item>"
@@ -55,6 +56,7 @@ Public Class ExtrasDownloadTests
         Assert.Equal(3000, New FileInfo(Path.Combine(folder, "small.mp3")).Length)
         Assert.Equal(Path.Combine(folder, "small.mp3"), Item("small.mp3").SelectSingleNode("Download/FullFileName").InnerText)
         Assert.Null(Item("big.mp3").SelectSingleNode("Download"))
+        Assert.Null(Item("huge.mp3").SelectSingleNode("Download"))
         Assert.StartsWith("Problem getting the file: ", Item("gone.mp3").SelectSingleNode("Download/Problem").InnerText)
     End Sub
 
@@ -70,6 +72,10 @@ Public Class ExtrasDownloadTests
         Aggregator.WhileAnswering(Sub(shown) If shown.Text = "Disable inactivity monitoring?" Then shown.DialogResult = DialogResult.No,
                                   Sub() mainForm.mnuTDownloads.PerformClick())
         Assert.Equal("Allow only small &downloads", mainForm.mnuTDownloads.Text)
+        Item("gone.mp3").SelectSingleNode("Enclosure").Attributes("Size").Value = ""
+        Aggregator.WhileAnswering(Sub(shown) If shown.Text = "Unexpected Problem" Then shown.DialogResult = DialogResult.OK,
+                                  Sub() initForm.NotifyIcon.ContextMenu.MenuItems(1).PerformClick())
+        Assert.Equal("Pod / gone.mp3 | Download of unknown size due after " & Now.AddHours(2).ToString("HH:mm"), Rows()(2))
         xmlSettings.DocumentElement.SelectSingleNode("DownloadControl/TimeLimitFrom").InnerText = Now.AddHours(-1).ToString("HH:mm")
         initForm.DownloaderTimer.Interval = 100
         Assert.True(Aggregator.PumpUntil(Function() Item("big.mp3").SelectSingleNode("Download") IsNot Nothing))
@@ -106,7 +112,7 @@ Public Class ExtrasDownloadTests
         initForm.NotifyIcon.ContextMenu.MenuItems(1).PerformClick()
 
         Assert.Equal({"Pod / small.mp3 | Downloaded to " & Path.Combine(folder, "small.mp3"), "Pod / big.mp3 | Manual download 49K",
-                      "Pod / gone.mp3 | " & Item("gone.mp3").SelectSingleNode("Download/Problem").InnerText}, Rows())
+                      "Pod / gone.mp3 | " & Item("gone.mp3").SelectSingleNode("Download/Problem").InnerText, "Pod / huge.mp3 | Manual download 2,929,688K"}, Rows())
         Choose("big.mp3")
         downloadsForm.btnQueue.PerformClick()
         Assert.Equal("Pod / big.mp3 | Queued for downloading", Rows()(1))
@@ -131,6 +137,11 @@ Public Class ExtrasDownloadTests
         Assert.Equal(50000, New FileInfo(Path.Combine(folder, "big.mp3")).Length)
         initForm.NotifyIcon.ContextMenu.MenuItems(1).PerformClick()
         Assert.True(downloadsForm.cbHideDropped.Checked)
+        Assert.True(Aggregator.PumpUntil(Function() Item("gone.mp3").SelectSingleNode("Download/Problem") IsNot Nothing))
+        downloadsForm.btnRefresh.PerformClick()
+        Choose("gone.mp3")
+        downloadsForm.btnDrop.PerformClick()
+        Assert.DoesNotContain(Rows(), Function(row) row.StartsWith("Pod / gone.mp3"))
     End Sub
 
     <Fact>
@@ -152,5 +163,9 @@ Public Class ExtrasDownloadTests
         Assert.Null(Item("big.mp3").SelectSingleNode("Force"))
         Assert.NotNull(Item("big.mp3").SelectSingleNode("Download/Drop"))
         Assert.Equal("Ignore", Item("big.mp3").SelectSingleNode("Status").InnerText)
+        mainForm.TreeView.SelectedNode = mainForm.TreeView.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.Contains("gone.mp3"))
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mainForm.TreeView, {New KeyEventArgs(Keys.Delete)})
+        Assert.NotNull(Item("gone.mp3").SelectSingleNode("Download/Drop"))
+        Assert.Null(Item("gone.mp3").SelectSingleNode("Download/Problem"))
     End Sub
 End Class
