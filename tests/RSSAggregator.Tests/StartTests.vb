@@ -32,6 +32,15 @@ Public Class StartTests
         Assert.True(mainForm.Visible)
         Assert.Equal({"News", "Categories", "Weather"}, mainForm.MainTab.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text).ToArray())
         Assert.Equal("Main", xmlSettings.DocumentElement.SelectSingleNode("TreeView").InnerText)
+
+        mainForm.Close()
+        xmlSettings.DocumentElement.SelectSingleNode("TreeView").InnerText = "Weather"
+        xmlSettings.DocumentElement.SelectSingleNode("Weather").InnerXml = "<Location><loc id=""UKXX0085""><dnam>London</dnam></loc></Location>"
+        initForm.NotifyIcon.ContextMenu.MenuItems(0).PerformClick()
+
+        Assert.Equal(2, mainForm.MainTab.SelectedIndex)
+        Assert.Equal("London", mainForm.WeatherTreeView.Nodes(0).Text)
+        Assert.Empty(mainForm.TreeView.Nodes)
     End Sub
 
     <Fact>
