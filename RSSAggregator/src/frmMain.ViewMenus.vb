@@ -373,9 +373,8 @@ nxt:
     End Sub
 
     ''' <summary>
-    ''' Writes the exception-mask bits of the floating-point control word through msvcrt's
-    ''' _controlfp. Only the bits selected by _MCW_EW change, and every other control-word bit is
-    ''' kept.
+    ''' Masks the invalid-operation floating-point exception through msvcrt's _controlfp. Only the
+    ''' bit selected by the mask, _EM_INVALID, changes, and every other control-word bit is kept.
     ''' </summary>
     Private Sub FixFPU()
         _controlfp(_MCW_EW, _EM_INVALID)
