@@ -207,7 +207,7 @@ Partial Public Class Main
         Dim dtTemp As Date
         Dim expError As Exception
         Dim xmlAttribute As Object
-        Dim xmlGUIDNode As XmlNode
+        Dim xmlItemNode As XmlNode
 
         'Validate for version 0.91 compatibility
         'Are these checks necessary?  It might still be possible to create 0.91 code
@@ -319,53 +319,53 @@ Partial Public Class Main
         ' From here the item element is edited in place. Each empty field removes its element and
         ' each filled one creates or reuses it, so no empty elements are saved. New elements are
         ' appended, so their order follows the order in which fields were first filled.
-        xmlGUIDNode = rssItem
+        xmlItemNode = rssItem
 
         'Update the tree --> XML record (a lot of work here to ensure no unrequired elements get in there)
         If txtItemTitle.Text.Trim = "" Then
             'Remove any specification in the XML
-            If xmlGUIDNode.SelectSingleNode("title") IsNot Nothing Then
-                xmlGUIDNode.RemoveChild(xmlGUIDNode.SelectSingleNode("title"))
+            If xmlItemNode.SelectSingleNode("title") IsNot Nothing Then
+                xmlItemNode.RemoveChild(xmlItemNode.SelectSingleNode("title"))
             End If
         Else
             'Ensure there is data in the XML file
-            If xmlGUIDNode.SelectSingleNode("title") Is Nothing Then
+            If xmlItemNode.SelectSingleNode("title") Is Nothing Then
                 xmlNode = xmlDocument.CreateElement("title")
-                xmlGUIDNode.AppendChild(xmlNode)
+                xmlItemNode.AppendChild(xmlNode)
             Else
-                xmlNode = xmlGUIDNode.SelectSingleNode("title")
+                xmlNode = xmlItemNode.SelectSingleNode("title")
             End If
             xmlNode.InnerText = txtItemTitle.Text.Trim
         End If
 
         If txtItemLink.Text.Trim = "" Then
             'Remove any specification in the XML
-            If xmlGUIDNode.SelectSingleNode("link") IsNot Nothing Then
-                xmlGUIDNode.RemoveChild(xmlGUIDNode.SelectSingleNode("link"))
+            If xmlItemNode.SelectSingleNode("link") IsNot Nothing Then
+                xmlItemNode.RemoveChild(xmlItemNode.SelectSingleNode("link"))
             End If
         Else
             'Ensure there is data in the XML file
-            If xmlGUIDNode.SelectSingleNode("link") Is Nothing Then
+            If xmlItemNode.SelectSingleNode("link") Is Nothing Then
                 xmlNode = xmlDocument.CreateElement("link")
-                xmlGUIDNode.AppendChild(xmlNode)
+                xmlItemNode.AppendChild(xmlNode)
             Else
-                xmlNode = xmlGUIDNode.SelectSingleNode("link")
+                xmlNode = xmlItemNode.SelectSingleNode("link")
             End If
             xmlNode.InnerText = txtItemLink.Text.Trim
         End If
 
         If txtItemDescription.Text.Trim = "" Then
             'Remove any specification in the XML
-            If xmlGUIDNode.SelectSingleNode("description") IsNot Nothing Then
-                xmlGUIDNode.RemoveChild(xmlGUIDNode.SelectSingleNode("description"))
+            If xmlItemNode.SelectSingleNode("description") IsNot Nothing Then
+                xmlItemNode.RemoveChild(xmlItemNode.SelectSingleNode("description"))
             End If
         Else
             'Ensure there is data in the XML file
-            If xmlGUIDNode.SelectSingleNode("description") Is Nothing Then
+            If xmlItemNode.SelectSingleNode("description") Is Nothing Then
                 xmlNode = xmlDocument.CreateElement("description")
-                xmlGUIDNode.AppendChild(xmlNode)
+                xmlItemNode.AppendChild(xmlNode)
             Else
-                xmlNode = xmlGUIDNode.SelectSingleNode("description")
+                xmlNode = xmlItemNode.SelectSingleNode("description")
             End If
             xmlNode.InnerText = txtItemDescription.Text.Trim
         End If
@@ -374,16 +374,16 @@ Partial Public Class Main
         ' removed, even though the guid and date were checked above.
         If txtItemGUID.Text.Trim = "" Or Not rb20.Checked Then
             'Remove any specification in the XML
-            If xmlGUIDNode.SelectSingleNode("guid") IsNot Nothing Then
-                xmlGUIDNode.RemoveChild(xmlGUIDNode.SelectSingleNode("guid"))
+            If xmlItemNode.SelectSingleNode("guid") IsNot Nothing Then
+                xmlItemNode.RemoveChild(xmlItemNode.SelectSingleNode("guid"))
             End If
         Else
             'Ensure there is data in the XML file
-            If xmlGUIDNode.SelectSingleNode("guid") Is Nothing Then
+            If xmlItemNode.SelectSingleNode("guid") Is Nothing Then
                 xmlNode = xmlDocument.CreateElement("guid")
-                xmlGUIDNode.AppendChild(xmlNode)
+                xmlItemNode.AppendChild(xmlNode)
             Else
-                xmlNode = xmlGUIDNode.SelectSingleNode("guid")
+                xmlNode = xmlItemNode.SelectSingleNode("guid")
             End If
             xmlNode.InnerText = txtItemGUID.Text.Trim
 
@@ -399,21 +399,21 @@ Partial Public Class Main
 
         If txtItemUpdated.Text.Trim = "" Or Not rb20.Checked Then
             'Remove any specification in the XML
-            If xmlGUIDNode.SelectSingleNode("pubDate") IsNot Nothing Then
-                xmlGUIDNode.RemoveChild(xmlGUIDNode.SelectSingleNode("pubDate"))
+            If xmlItemNode.SelectSingleNode("pubDate") IsNot Nothing Then
+                xmlItemNode.RemoveChild(xmlItemNode.SelectSingleNode("pubDate"))
             End If
         Else
             'Ensure there is data in the XML file
-            If xmlGUIDNode.SelectSingleNode("pubDate") Is Nothing Then
+            If xmlItemNode.SelectSingleNode("pubDate") Is Nothing Then
                 xmlNode = xmlDocument.CreateElement("pubDate")
-                xmlGUIDNode.AppendChild(xmlNode)
+                xmlItemNode.AppendChild(xmlNode)
             Else
-                xmlNode = xmlGUIDNode.SelectSingleNode("pubDate")
+                xmlNode = xmlItemNode.SelectSingleNode("pubDate")
             End If
             xmlNode.InnerText = txtItemUpdated.Text.Trim
         End If
 
-        xmlGUIDNode = Nothing
+        xmlItemNode = Nothing
 
         'Set the flags and exit
         blnChannelDirty = True
@@ -653,7 +653,7 @@ Partial Public Class Main
     Private Sub treeView_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles treeView.MouseDown
         ' An upper bound of 3 gives four entries, one per menu item below.
         Dim arrMenuItems(3) As MenuItem
-        Dim ContextMenu As ContextMenu
+        Dim treeMenu As ContextMenu
 
         '### Get the node details
         ndClickedTreeViewNode = treeView.GetNodeAt(e.X, e.Y)
@@ -675,12 +675,12 @@ Partial Public Class Main
         arrMenuItems(2) = New MenuItem("Add a new item after this one", AddressOf RightClickAddAfter)
         arrMenuItems(3) = New MenuItem("Remove this item", AddressOf RightClickRemoveItem)
 
-        ContextMenu = New ContextMenu(arrMenuItems)
+        treeMenu = New ContextMenu(arrMenuItems)
 
         ' Rebuilt on every mouse button press over a node, so the menu is in place before a right
         ' click shows it. Its actions work on ndClickedTreeViewNode, which can differ from the
         ' selected node.
-        treeView.ContextMenu = ContextMenu
+        treeView.ContextMenu = treeMenu
     End Sub
 
     '### Handle Right Click menu options

@@ -197,29 +197,29 @@ Partial Public Class Main
         ' Reused for every element created below. It only ever holds the most recent one.
         Dim newElem As XmlNode
         ' add <channel> details
-        Dim node2 As XmlNode = xmlDocument.SelectSingleNode("rss/channel")
+        Dim parentNode As XmlNode = xmlDocument.SelectSingleNode("rss/channel")
         ' add <title>
         If xmlDocument.SelectSingleNode("rss/channel/title") Is Nothing Then
             newElem = xmlDocument.CreateElement("title")
-            node2.AppendChild(newElem)
+            parentNode.AppendChild(newElem)
         End If
         xmlDocument.SelectSingleNode("rss/channel/title").InnerText = txtChTitle.Text.Trim
         ' add <link>
         If xmlDocument.SelectSingleNode("rss/channel/link") Is Nothing Then
             newElem = xmlDocument.CreateElement("link")
-            node2.AppendChild(newElem)
+            parentNode.AppendChild(newElem)
         End If
         xmlDocument.SelectSingleNode("rss/channel/link").InnerText = txtChLink.Text.Trim
         ' add <description>
         If xmlDocument.SelectSingleNode("rss/channel/description") Is Nothing Then
             newElem = xmlDocument.CreateElement("description")
-            node2.AppendChild(newElem)
+            parentNode.AppendChild(newElem)
         End If
         xmlDocument.SelectSingleNode("rss/channel/description").InnerText = txtChDescription.Text.Trim
         ' add <language>
         If xmlDocument.SelectSingleNode("rss/channel/language") Is Nothing Then
             newElem = xmlDocument.CreateElement("language")
-            node2.AppendChild(newElem)
+            parentNode.AppendChild(newElem)
         End If
         ' If no language is chosen, the element just created above is removed again, so the
         ' channel ends up with no language element.
@@ -231,7 +231,7 @@ Partial Public Class Main
         Else
             If xmlDocument.SelectSingleNode("rss/channel/language") Is Nothing Then
                 newElem = xmlDocument.CreateElement("language")
-                node2.AppendChild(newElem)
+                parentNode.AppendChild(newElem)
             End If
             ' Stores only the text after the first colon, trimmed. An entry such as "English:
             ' en-us" gives "en-us". With no colon, IndexOf returns -1, so the whole text is
@@ -246,7 +246,7 @@ Partial Public Class Main
         Else
             If xmlDocument.SelectSingleNode("rss/channel/copyright") Is Nothing Then
                 newElem = xmlDocument.CreateElement("copyright")
-                node2.AppendChild(newElem)
+                parentNode.AppendChild(newElem)
             End If
             xmlDocument.SelectSingleNode("rss/channel/copyright").InnerText = txtChCopyright.Text.Trim
         End If
@@ -258,13 +258,13 @@ Partial Public Class Main
         Else
             If xmlDocument.SelectSingleNode("rss/channel/lastBuildDate") Is Nothing Then
                 newElem = xmlDocument.CreateElement("lastBuildDate")
-                node2.AppendChild(newElem)
+                parentNode.AppendChild(newElem)
             End If
             xmlDocument.SelectSingleNode("rss/channel/lastBuildDate").InnerText = txtChUpdated.Text.Trim
         End If
 
-        ' node2 is reused below for the image element.
-        node2 = Nothing
+        ' parentNode is reused below for the image element.
+        parentNode = Nothing
         ' add <image> details
         If txtImgURL.Text.Trim = "" Then
             If xmlDocument.SelectSingleNode("rss/channel/image") Is Nothing Then
@@ -278,23 +278,23 @@ Partial Public Class Main
                 xmlDocument.SelectSingleNode("rss/channel").AppendChild(newElem)
             End If
             ' Every image child below is appended under this node.
-            node2 = xmlDocument.SelectSingleNode("rss/channel/image")
+            parentNode = xmlDocument.SelectSingleNode("rss/channel/image")
             ' add <url>
             If xmlDocument.SelectSingleNode("rss/channel/image/url") Is Nothing Then
                 newElem = xmlDocument.CreateElement("url")
-                node2.AppendChild(newElem)
+                parentNode.AppendChild(newElem)
             End If
             xmlDocument.SelectSingleNode("rss/channel/image/url").InnerText = txtImgURL.Text.Trim
             ' add <title>
             If xmlDocument.SelectSingleNode("rss/channel/image/title") Is Nothing Then
                 newElem = xmlDocument.CreateElement("title")
-                node2.AppendChild(newElem)
+                parentNode.AppendChild(newElem)
             End If
             xmlDocument.SelectSingleNode("rss/channel/image/title").InnerText = txtImgTitle.Text.Trim
             ' add <link>
             If xmlDocument.SelectSingleNode("rss/channel/image/link") Is Nothing Then
                 newElem = xmlDocument.CreateElement("link")
-                node2.AppendChild(newElem)
+                parentNode.AppendChild(newElem)
             End If
             xmlDocument.SelectSingleNode("rss/channel/image/link").InnerText = txtImgLink.Text.Trim
 
@@ -309,7 +309,7 @@ Partial Public Class Main
             Else
                 If xmlDocument.SelectSingleNode("rss/channel/image/height") Is Nothing Then
                     newElem = xmlDocument.CreateElement("height")
-                    node2.AppendChild(newElem)
+                    parentNode.AppendChild(newElem)
                 End If
                 xmlDocument.SelectSingleNode("rss/channel/image/height").InnerText = String.Format("{0:#0}", CDbl(txtImgHeight.Text.Trim))
             End If
@@ -322,11 +322,11 @@ Partial Public Class Main
             Else
                 If xmlDocument.SelectSingleNode("rss/channel/image/width") Is Nothing Then
                     newElem = xmlDocument.CreateElement("width")
-                    node2.AppendChild(newElem)
+                    parentNode.AppendChild(newElem)
                 End If
                 xmlDocument.SelectSingleNode("rss/channel/image/width").InnerText = String.Format("{0:#0}", CDbl(txtImgWidth.Text.Trim))
             End If
-            node2 = Nothing
+            parentNode = Nothing
         End If
         ' The screen now matches the document, but the document differs from the saved file,
         ' so it still needs saving.

@@ -151,7 +151,7 @@ Partial Public Class Main
 
             Else
                 ' Ordinary drop of a file.  No need to read it, just use its path.
-                txtField.Text = CType(sCheckDrop, String)
+                txtField.Text = sCheckDrop
 
             End If
         End If

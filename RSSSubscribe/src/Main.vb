@@ -47,11 +47,11 @@ Public Class Main
 
         Dim strBuffer As Byte
         Dim strLine As Byte
-        Dim lngBytesWritten As Integer
+        Dim lngBytesRead As Integer
         Dim lngResult As Integer
         strBuffer = 0
-        lngBytesWritten = 0
-        lngResult = CallNamedPipe("\\.\pipe\CITARSSAggregator", strBuffer, 1, strLine, 1, lngBytesWritten, 1000)
+        lngBytesRead = 0
+        lngResult = CallNamedPipe("\\.\pipe\CITARSSAggregator", strBuffer, 1, strLine, 1, lngBytesRead, 1000)
 
         ' lngResult tells us if we successfully read from a pipe.  The pipe may be running,
         ' but may not actually have provided us with any data.
@@ -62,10 +62,10 @@ Public Class Main
         ' so the pipe server can close.
 
         If lngResult > 0 Then
-            If lngBytesWritten > 0 Then
+            If lngBytesRead > 0 Then
                 strBuffer = 1
-                While strLine <> 0 And lngBytesWritten > 0 And lngResult > 0
-                    lngResult = CallNamedPipe("\\.\pipe\CITARSSAggregator", strBuffer, 1, strLine, 1, lngBytesWritten, 1000)
+                While strLine <> 0 And lngBytesRead > 0 And lngResult > 0
+                    lngResult = CallNamedPipe("\\.\pipe\CITARSSAggregator", strBuffer, 1, strLine, 1, lngBytesRead, 1000)
                 End While
             End If
         End If
@@ -131,9 +131,9 @@ Public Class Main
         Dim content As String = GetPageText(response, feedURL)
 
         StreamOut = New FileStream(Path.Combine(GetTempFilesFolder(), "Feed.xml"), FileMode.Create)
-        Dim writr As New StreamWriter(StreamOut, System.Text.Encoding.ASCII)
-        writr.WriteLine(content)
-        writr.Close()
+        Dim feedWriter As New StreamWriter(StreamOut, System.Text.Encoding.ASCII)
+        feedWriter.WriteLine(content)
+        feedWriter.Close()
         feedPageWritten = True
 
     End Sub
@@ -254,25 +254,25 @@ Public Class Main
 
         If aggregatorListFileNameCanBeOverridden Then
 
-            Dim stringToUse As String = ""
+            Dim aggregatorFolder As String = ""
 
             If Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)) Then
                 Try
                     Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "WELTENOR\RSSA"))
-                    stringToUse = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "WELTENOR\RSSA")
+                    aggregatorFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "WELTENOR\RSSA")
                 Catch ex As Exception
                 End Try
             End If
 
-            If stringToUse = "" Then
+            If aggregatorFolder = "" Then
                 Try
                     Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "WELTENOR\RSSA"))
-                    stringToUse = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "WELTENOR\RSSA")
+                    aggregatorFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "WELTENOR\RSSA")
                 Catch ex As Exception
                 End Try
             End If
 
-            If stringToUse <> "" Then aggregatorListFileName = Path.Combine(stringToUse, "AggregatorList.xml")
+            If aggregatorFolder <> "" Then aggregatorListFileName = Path.Combine(aggregatorFolder, "AggregatorList.xml")
             aggregatorListFileNameCanBeOverridden = False
         End If
 

@@ -336,7 +336,7 @@ Module Module1
 
         If Trim(Command).StartsWith("FILE") Then
             Dim myXMLFeed As XmlDocument
-            Dim pageFeedIsRSS2 As Boolean
+            Dim pageFeedIsRSS As Boolean
             Dim myXMLProblem As Exception
 
             Try
@@ -391,7 +391,7 @@ Module Module1
                 If feedURL = "" Then
                     feedURL = GetFeedURL(myXMLFeed, "RSS2", feedTitle)
                 End If
-                pageFeedIsRSS2 = True
+                pageFeedIsRSS = True
             Else
                 Dim nameSpaceManager As XmlNamespaceManager
                 'MSFT: At this point an attempt should be made to figure out if the XML
@@ -431,7 +431,7 @@ Module Module1
                     If feedURL = "" Then
                         feedURL = GetFeedURL(myXMLFeed, "RSS1", feedTitle)
                     End If
-                    pageFeedIsRSS2 = True
+                    pageFeedIsRSS = True
                     '**************************ATOM
                 Else
                     nameSpaceManager = New XmlNamespaceManager(myXMLFeed.NameTable)
@@ -465,7 +465,7 @@ Module Module1
                         If feedURL = "" Then
                             feedURL = GetFeedURL(myXMLFeed, "ATOM", feedTitle)
                         End If
-                        pageFeedIsRSS2 = False
+                        pageFeedIsRSS = False
                     Else
                         If MessageBox.Show("The feed subscription program cannot identify the feed as a valid RSS or Atom feed." & vbCrLf & _
                        "The feed subscription process has failed." & vbCrLf & _
@@ -493,7 +493,7 @@ Module Module1
                 Application.Exit()
                 End
             End If
-            If pageFeedIsRSS2 Then
+            If pageFeedIsRSS Then
                 If feedTitle = "" Then
                     updateDescription = "You have clicked a link that has identified itself as an RSS feed.  " & _
                                         "If you want, you can add this feed to the WELTENOR RSS Aggregator.  " & _
@@ -635,11 +635,10 @@ Module Module1
             Return ""
         End If
 
-        Dim typeInfo As HttpWebResponse
-        Dim pageText As String = GetPageText(typeInfo, feedURL)
+        Dim pageResponse As HttpWebResponse
+        Dim pageText As String = GetPageText(pageResponse, feedURL)
         Dim elementIndex As Integer = 0
         Dim headRegExpression As Regex
-        Dim lookForHead As Match
         Dim headText As String
         Dim linkRegExpression As Regex
         Dim linkMatches As Match
@@ -647,8 +646,7 @@ Module Module1
         Dim headURLs() As String
 
         headRegExpression = New Regex("<HEAD[^>]*>.*</HEAD\s*>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        lookForHead = headRegExpression.Match(pageText)
-        headText = lookForHead.Value
+        headText = headRegExpression.Match(pageText).Value
 
         linkRegExpression = New Regex("<LINK[^>]*>", _
                                       RegexOptions.IgnoreCase Or RegexOptions.Singleline)
@@ -660,9 +658,9 @@ Module Module1
                 If feedType = "ATOM" Then
                     If link.Replace(" ", "").Replace("""", "").Replace("'", "").ToLower.IndexOf("application/atom+xml") <> -1 _
                     OrElse link.Replace(" ", "").Replace("""", "").ToLower.IndexOf("application/x.atom+xml") <> -1 Then
-                        If GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
+                        If GETURLFromLink(link, pageResponse.ResponseUri.Authority, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
                             ReDim Preserve headURLs(elementIndex)
-                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL))
+                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, pageResponse.ResponseUri.Authority, feedURL))
                             elementIndex += 1
                         End If
                     End If
@@ -670,9 +668,9 @@ Module Module1
                     If link.Replace(" ", "").Replace("""", "").Replace("'", "").ToLower.IndexOf("application/rss+xml") <> -1 _
                     OrElse link.Replace(" ", "").Replace("""", "").ToLower.IndexOf("application/rdf+xml") <> -1 _
                     OrElse link.Replace(" ", "").Replace("""", "").ToLower.IndexOf("text/xml") <> -1 Then
-                        If GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
+                        If GETURLFromLink(link, pageResponse.ResponseUri.Authority, feedURL) <> "" Then 'feedURL has the current URL at this point (not changed to page URL yet).  GETURLFromLink does not change it
                             ReDim Preserve headURLs(elementIndex)
-                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, typeInfo.ResponseUri.Authority, feedURL))
+                            headURLs(elementIndex) = CleanUpURL(GETURLFromLink(link, pageResponse.ResponseUri.Authority, feedURL))
                             elementIndex += 1
                         End If
                     End If
@@ -694,10 +692,10 @@ Module Module1
         End If
 
         Dim pageXMLFeed As XmlDocument
-        Dim feedHomePageAddress As String
+        Dim pageFeedTitle As String
 
         For Each thePage As String In headURLs
-            pageText = GetPageText(typeInfo, thePage)
+            pageText = GetPageText(pageResponse, thePage)
             pageXMLFeed = New XmlDocument
             Try
                 pageXMLFeed.LoadXml(pageText)
@@ -712,10 +710,10 @@ Module Module1
             'Lines to check that the pages have the same title as feedTitle
             'MSFT: In general the page title may include the feed title, and be longer, adding by example "RSS" or "RSS "
             '      It would be good to check if the feedTitle is included in the page title
-            feedHomePageAddress = ""
+            pageFeedTitle = ""
             If Not pageXMLFeed.SelectSingleNode("rss") Is Nothing Then
                 If Not pageXMLFeed.DocumentElement.SelectSingleNode("channel/title") Is Nothing Then
-                    feedHomePageAddress = pageXMLFeed.DocumentElement.SelectSingleNode("channel/title").InnerText
+                    pageFeedTitle = pageXMLFeed.DocumentElement.SelectSingleNode("channel/title").InnerText
                 End If
             Else
                 Dim nameSpaceManager As XmlNamespaceManager
@@ -725,7 +723,7 @@ Module Module1
                 nameSpaceManager.AddNamespace("rdf", "http://www.w3.org/1999/02/22-rdf-syntax-ns#")
                 If Not pageXMLFeed.SelectSingleNode("rdf:RDF", nameSpaceManager) Is Nothing Then
                     If Not pageXMLFeed.DocumentElement.SelectSingleNode("rss:channel/rss:title", nameSpaceManager) Is Nothing Then
-                        feedHomePageAddress = pageXMLFeed.DocumentElement.SelectSingleNode("rss:channel/rss:title", nameSpaceManager).InnerText
+                        pageFeedTitle = pageXMLFeed.DocumentElement.SelectSingleNode("rss:channel/rss:title", nameSpaceManager).InnerText
                     End If
                 Else
                     nameSpaceManager = New XmlNamespaceManager(pageXMLFeed.NameTable)
@@ -733,14 +731,14 @@ Module Module1
                     nameSpaceManager.AddNamespace("atom1", "http://www.w3.org/2005/Atom")
                     If Not pageXMLFeed.SelectSingleNode("atom:feed|atom1:feed", nameSpaceManager) Is Nothing Then
                         If Not pageXMLFeed.DocumentElement.SelectSingleNode("atom:title|atom1:title", nameSpaceManager) Is Nothing Then
-                            feedHomePageAddress = pageXMLFeed.DocumentElement.SelectSingleNode("atom:title|atom1:title", nameSpaceManager).InnerText
+                            pageFeedTitle = pageXMLFeed.DocumentElement.SelectSingleNode("atom:title|atom1:title", nameSpaceManager).InnerText
                         End If
                     Else
                         Continue For
                     End If
                 End If
             End If
-            If feedHomePageAddress = feedTitle Then
+            If pageFeedTitle = feedTitle Then
                 Return thePage
             End If
         Next
