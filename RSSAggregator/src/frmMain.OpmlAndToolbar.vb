@@ -7,10 +7,6 @@ Imports System.Xml
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' When cast to MessageBoxIcon, 16 is the Hand/Stop/Error icon.
-    ''' </summary>
-
     Private Sub mnuFExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFExport.Click
 
         Dim sCatBF As Boolean = False
@@ -282,7 +278,7 @@ CategoryCheckedOK:
             xmlSource.LoadXml(srdInput.ReadToEnd)
         Catch ex As Exception
             'Not a valid xml file.  Stop here
-            MessageBox.Show("The file you selected is not a valid xml file.  Cannot proceed." & vbCrLf & "Problem is: " & ex.Message, "Invalid file", MessageBoxButtons.OK, CType(_EM_INVALID, MessageBoxIcon))
+            MessageBox.Show("The file you selected is not a valid xml file.  Cannot proceed." & vbCrLf & "Problem is: " & ex.Message, "Invalid file", MessageBoxButtons.OK, MessageBoxIcon.Error)
             ' The reader and stream are closed here as well, because Exit Sub skips the closing
             ' lines below.
             srdInput.Close()
@@ -297,7 +293,7 @@ CategoryCheckedOK:
         'Make sure that this is an OPML file - look for the <opml> tag
         If xmlSource.SelectSingleNode("opml") Is Nothing Then
             'It is not
-            MessageBox.Show("File is not in OPML format.  'opml' tag is missing.", "Invalid file", MessageBoxButtons.OK, CType(_EM_INVALID, MessageBoxIcon))
+            MessageBox.Show("File is not in OPML format.  'opml' tag is missing.", "Invalid file", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
 
@@ -321,7 +317,7 @@ CategoryCheckedOK:
         'Find out if we have a body tag.  No tag means malformed XML.
         If xmlSource.DocumentElement.SelectSingleNode("body") Is Nothing Then
             'Invalid file - no body tag
-            MessageBox.Show("File is not in OPML format.  'body' tag is missing.", "Invalid file", MessageBoxButtons.OK, CType(_EM_INVALID, MessageBoxIcon))
+            MessageBox.Show("File is not in OPML format.  'body' tag is missing.", "Invalid file", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
 
@@ -340,7 +336,7 @@ CategoryCheckedOK:
             ElseIf itmList.SelectSingleNode("outline") Is Nothing Then
                 'No source file.  Not much point us continuing then...
                 'Invalid file - outline type must be rss, containing an xmlurl attribute
-                MessageBox.Show("File is not in OPML RSS Feed format.  'outline' tag does not have an xmlurl or xmlUrl attribute.", "Invalid file", MessageBoxButtons.OK, CType(_EM_INVALID, MessageBoxIcon))
+                MessageBox.Show("File is not in OPML RSS Feed format.  'outline' tag does not have an xmlurl or xmlUrl attribute.", "Invalid file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
         Next
@@ -349,7 +345,7 @@ CategoryCheckedOK:
         ' no outlines at all.
         If Not sStartOK Then
             'No channels.  Nothing to do
-            MessageBox.Show("No channel descriptions found.  There is nothing to do.", "Nothing to do", MessageBoxButtons.OK, CType(_EM_INVALID, MessageBoxIcon))
+            MessageBox.Show("No channel descriptions found.  There is nothing to do.", "Nothing to do", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
 
@@ -533,7 +529,7 @@ CategoryCheckedOK:
                             ' normally the system browser.
                             Process.Start(Browser.LocationURL)
                         Catch ex As Exception
-                            MessageBox.Show("Problem opening the link provided by the feed supplier." & vbCrLf & "Problem is: " & ex.Message, "Web page problem", MessageBoxButtons.OK, CType(_EM_INVALID, MessageBoxIcon))
+                            MessageBox.Show("Problem opening the link provided by the feed supplier." & vbCrLf & "Problem is: " & ex.Message, "Web page problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
                     End If
                 Case 5 'Go

@@ -161,7 +161,7 @@ Public Class frmNewsFlash
         Else
             Me.Width = initialAlertWindowSize
         End If
-        Me.Height = capItemTitle.Height - _EM_INVALID + 64
+        Me.Height = capItemTitle.Height - 16 + 64
     End Sub
 
     ''' <summary>
