@@ -1,6 +1,5 @@
 Imports System.Xml
 Imports System.Threading
-Imports RSSAggregator.RSSTemplateEngine
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.InteropServices
 Imports ICSharpCode.SharpZipLib.Zip

@@ -1,7 +1,6 @@
 Imports System.IO, System.Xml
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
-Imports RSSAggregator.UIHelpers
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 #Region " Windows Form Designer generated code "
