@@ -9,9 +9,8 @@ Partial Public Class frmSettings : Inherits Form
 #Region " Windows Form Designer generated code "
 
     ''' <summary>
-    ''' Mask passed as the second argument of _controlfp to select the floating-point exception-mask
-    ''' bits of the control word. Only bits set in the mask are changed; the others keep their
-    ''' current value.
+    ''' All the floating-point exception-mask bits of the control word. FixFPU passes it as the new
+    ''' value, with _EM_INVALID as the mask, so only that bit is changed.
     ''' </summary>
     Private Const _MCW_EW As Integer = &H8001F
     ''' <summary>
@@ -22,7 +21,7 @@ Partial Public Class frmSettings : Inherits Form
 
     ''' <summary>
     ''' This is a P/Invoke into the C runtime. _controlfp sets the floating-point control word of
-    ''' the calling thread only and returns the previous word. A value changed here therefore
+    ''' the calling thread only and returns the resulting word. A value changed here therefore
     ''' applies only to the thread that made the call.
     ''' </summary>
     <System.Runtime.InteropServices.DllImport("msvcrt.dll")> _
@@ -181,12 +180,13 @@ Partial Public Class frmSettings : Inherits Form
     Private blnFlashFontItalic As Boolean
 
     ''' <summary>
-    ''' Shared at form level, so a response kept here outlives the method that obtained it.
+    ''' Held at form level, so a response kept here outlives the method that obtained it.
     ''' </summary>
     Private myHttpWebResponse As System.Net.HttpWebResponse
 
     ''' <summary>
-    ''' Starts False and is a form-level flag. It is never reset in the code shown here.
+    ''' Set by the save, done and cancel buttons as the form closes, so UpdateChannelSettings and
+    ''' the tab updates then return at once. The form's Load sets it back to False.
     ''' </summary>
     Private blnFormClosing As Boolean = False
 
