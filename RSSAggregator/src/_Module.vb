@@ -233,7 +233,7 @@ Public Module _Module
         Dim Categories(0) As String
         Dim X As Integer = 0
         Dim xmlItem, xmlChannel, xmlAttr As XmlNode
-        Dim xmlCategory As String
+        Dim categoryName As String
         For Each xmlChannel In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
             Dim category As String
             If xmlChannel.SelectSingleNode("Category") IsNot Nothing Then
@@ -283,9 +283,9 @@ AddedAlready:
             Dim xmlItemCounter, treeItemCounter As Long
             ' Get each category in turn from the string
             categoryCounter = -1
-            For Each xmlCategory In Categories
+            For Each categoryName In Categories
                 ' and add one for each category to the top level of the treeview
-                .Nodes.Add(xmlCategory)
+                .Nodes.Add(categoryName)
                 categoryCounter += 1
 
                 ' Get the channels for that category
@@ -296,8 +296,8 @@ AddedAlready:
                 xmlChannelCounter = 0
                 For Each xmlChannel In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
                     xmlChannelCounter = xmlChannelCounter + 1
-                    If UCase(xmlChannel.SelectSingleNode("Category").InnerText) = UCase(xmlCategory) _
-                    OrElse (xmlCategory = "Uncategorised" _
+                    If UCase(xmlChannel.SelectSingleNode("Category").InnerText) = UCase(categoryName) _
+                    OrElse (categoryName = "Uncategorised" _
                     AndAlso xmlChannel.SelectSingleNode("Category").InnerText = "") Then
                         ' Now add a channel from the xmlfile
                         .Nodes(CInt(categoryCounter)).Nodes.Add(PlainText(Trim$(xmlChannel.Attributes("Title").Value)))
@@ -387,12 +387,12 @@ AddedAlready:
                 ' Fix the channel category icon in case it changed
                 .Nodes(CInt(categoryCounter)).ImageIndex = 4
                 ' If there are any problems with any of the channels, change the category icon to Problem as well.
-                For Each xmlNodeX As TreeNode In .Nodes(CInt(categoryCounter)).Nodes
+                For Each channelTreeNode As TreeNode In .Nodes(CInt(categoryCounter)).Nodes
                     ' A category takes the worst icon among its channels. Any Problem (3) wins,
                     ' otherwise any New (2), otherwise the plain 4 set above.
-                    If xmlNodeX.ImageIndex = 3 Then
+                    If channelTreeNode.ImageIndex = 3 Then
                         .Nodes(CInt(categoryCounter)).ImageIndex = 3
-                    ElseIf xmlNodeX.ImageIndex = 2 _
+                    ElseIf channelTreeNode.ImageIndex = 2 _
                     AndAlso .Nodes(CInt(categoryCounter)).ImageIndex = 4 Then
                         .Nodes(CInt(categoryCounter)).ImageIndex = 2
                     End If
@@ -1003,35 +1003,35 @@ EntitiesDone:
     ''' "&amp;" as a mnemonic show it literally. An empty title falls back to the description.
     ''' </summary>
     Public Function GetTitle(ByVal xmlAlertItem As XmlNode)
-        Dim channelTitle As String = ""
+        Dim itemTitle As String = ""
         If Not xmlAlertItem.SelectSingleNode("Title") Is Nothing Then
-            channelTitle = xmlAlertItem.SelectSingleNode("Title").InnerText
+            itemTitle = xmlAlertItem.SelectSingleNode("Title").InnerText
         End If
-        Dim channelDescription As String = ""
+        Dim itemDescription As String = ""
         If Not xmlAlertItem.SelectSingleNode("Description") Is Nothing Then
-            channelDescription = xmlAlertItem.SelectSingleNode("Description").InnerText
+            itemDescription = xmlAlertItem.SelectSingleNode("Description").InnerText
         End If
 
-        If Trim(channelTitle) = "" Then
-            channelTitle = channelDescription
+        If Trim(itemTitle) = "" Then
+            itemTitle = itemDescription
         End If
 
         ' get the first 100 characters of the title in plain text - chopping back a bit if required to avoid chopping a word off!
-        If channelTitle = channelDescription Then
-            If PlainText(channelTitle).Length < 100 Then
-                Return Replace$(PlainText(channelTitle), "&", "&&")
+        If itemTitle = itemDescription Then
+            If PlainText(itemTitle).Length < 100 Then
+                Return Replace$(PlainText(itemTitle), "&", "&&")
             Else
                 ' Searching from index 98 keeps at least 98 characters and never cuts inside a
                 ' word. With no later space, the full text is returned.
-                Dim w As Integer = PlainText(channelTitle).IndexOf(" ", 98)
+                Dim w As Integer = PlainText(itemTitle).IndexOf(" ", 98)
                 If w < 0 Then
-                    Return Replace$(PlainText(channelTitle), "&", "&&")
+                    Return Replace$(PlainText(itemTitle), "&", "&&")
                 Else
-                    Return Replace$(PlainText(channelTitle).Substring(0, w) & "...", "&", "&&")
+                    Return Replace$(PlainText(itemTitle).Substring(0, w) & "...", "&", "&&")
                 End If
             End If
         Else
-            Return Replace$(PlainText(channelTitle), "&", "&&")
+            Return Replace$(PlainText(itemTitle), "&", "&&")
         End If
     End Function
     Public Sub Shutdown()
@@ -1836,8 +1836,8 @@ GoToFinishUp:
     Public Function GetWebPageAsString(ByRef myHttpWebResponse As HttpWebResponse) As String
         ' varation to deal with compressed pages
         Dim getBuffer(1024) As Byte
-        Dim scratchBuffer As Object
-        Dim tl As Long = 0
+        Dim bytesRead As Object
+        Dim totalBytesRead As Long = 0
         Dim filesize As Long = myHttpWebResponse.ContentLength
 
         ' ContentLength is 0 only for a declared empty body. An unknown length is -1, and then the
@@ -1845,17 +1845,17 @@ GoToFinishUp:
         If filesize = 0 Then Return ""
 
         Dim responseStrm As Stream = myHttpWebResponse.GetResponseStream()
-        tl = 0
-        scratchBuffer = responseStrm.Read(getBuffer, tl, 1024)
-        While scratchBuffer <> 0
-            tl = tl + scratchBuffer
+        totalBytesRead = 0
+        bytesRead = responseStrm.Read(getBuffer, totalBytesRead, 1024)
+        While bytesRead <> 0
+            totalBytesRead = totalBytesRead + bytesRead
             ' The buffer grows 1024 bytes past what has been read so each Read has room for a full
-            ' block. The final ReDim trims it to exactly tl bytes, or to an empty array when
+            ' block. The final ReDim trims it to exactly totalBytesRead bytes, or to an empty array when
             ' nothing arrived.
-            ReDim Preserve getBuffer(tl + 1023)
-            scratchBuffer = responseStrm.Read(getBuffer, tl, 1024)
+            ReDim Preserve getBuffer(totalBytesRead + 1023)
+            bytesRead = responseStrm.Read(getBuffer, totalBytesRead, 1024)
         End While
-        ReDim Preserve getBuffer(tl - 1)
+        ReDim Preserve getBuffer(totalBytesRead - 1)
 
         ' The data is in the buffer - first find out whether it's compressed or not
         Try
@@ -2781,10 +2781,10 @@ GoToFinishUp:
                 ' lazy ".*?". When a phrase ends with it, "$" is added so the match runs to the
                 ' end of the description. For example "Sponsored by <>" becomes "Sponsored by
                 ' .*?$" and removes everything from that phrase onward.
-                For Each xmlParent As XmlNode In xmlChannel.SelectNodes("AdvertMatch")
+                For Each xmlAdvertMatch As XmlNode In xmlChannel.SelectNodes("AdvertMatch")
                     ' Set up the string to be used as a regex
                     ' ensure \ and ^ are handled as ordinary text
-                    Dim advertMatchstring As String = xmlParent.InnerText.Replace("\", "\\")
+                    Dim advertMatchstring As String = xmlAdvertMatch.InnerText.Replace("\", "\\")
                     ' Escape any regex characters - look at the regex class in .net help for more details of characters.
                     ' handle ignore characters
                     advertmask = advertMatchstring.Replace("^", "\^").Replace(".", "\."). _
@@ -2830,9 +2830,9 @@ GoToFinishUp:
                         Case "URL"
                             If xmlItem.Attributes("Id").Value = channelItems(d).Link Then
                                 ' update the news item
-                                Dim updtX As Boolean = UpdateRSSItem(xmlItem, channelItems(d), xmlChannel)
+                                Dim itemChanged As Boolean = UpdateRSSItem(xmlItem, channelItems(d), xmlChannel)
                                 If Not updateMade Then
-                                    updateMade = updtX  ' Only changes a Boolean from false to true - never the reverse
+                                    updateMade = itemChanged  ' Only changes a Boolean from false to true - never the reverse
                                 End If
                                 channelItems(d).GUID = "%RSS Deleted%"
                                 xmlMatch = True
@@ -2841,9 +2841,9 @@ GoToFinishUp:
                         Case "GUID"
                             If xmlItem.Attributes("Id").Value = channelItems(d).GUID Then
                                 ' update the news item
-                                Dim updtX As Boolean = UpdateRSSItem(xmlItem, channelItems(d), xmlChannel)
+                                Dim itemChanged As Boolean = UpdateRSSItem(xmlItem, channelItems(d), xmlChannel)
                                 If Not updateMade Then
-                                    updateMade = updtX  ' Only changes a Boolean from false to true - never the reverse
+                                    updateMade = itemChanged  ' Only changes a Boolean from false to true - never the reverse
                                 End If
                                 channelItems(d).GUID = "%RSS Deleted%"
                                 xmlMatch = True
@@ -2852,9 +2852,9 @@ GoToFinishUp:
                         Case "Title"
                             If xmlItem.Attributes("Id").Value = channelItems(d).Title Then
                                 ' update the news item
-                                Dim updtX As Boolean = UpdateRSSItem(xmlItem, channelItems(d), xmlChannel)
+                                Dim itemChanged As Boolean = UpdateRSSItem(xmlItem, channelItems(d), xmlChannel)
                                 If Not updateMade Then
-                                    updateMade = updtX  ' Only changes a Boolean from false to true - never the reverse
+                                    updateMade = itemChanged  ' Only changes a Boolean from false to true - never the reverse
                                 End If
                                 channelItems(d).GUID = "%RSS Deleted%"
                                 xmlMatch = True

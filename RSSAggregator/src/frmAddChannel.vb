@@ -110,7 +110,7 @@ Public Class frmAddChannel
                 Else
                     ' Keeping it skips the format check; with no title found, the channel is saved
                     ' as "New channel".
-                    GoTo OnYeah
+                    GoTo AddTheChannel
                 End If
             End Try
 
@@ -139,15 +139,15 @@ Public Class frmAddChannel
                     Cursor.Current = Cursors.Default
                     Exit Sub
                 Else
-                    GoTo OnYeah
+                    GoTo AddTheChannel
                 End If
             End Try
             RSSResponse.Close()
 
-            Dim xmlRSS1 As XmlNode
+            Dim xmlRssRoot As XmlNode
             ' An un-namespaced "rss" root is taken as RSS 0.9x/2.0.
-            xmlRSS1 = rssNewDoc.SelectSingleNode("rss")
-            If Not (xmlRSS1 Is Nothing) Then
+            xmlRssRoot = rssNewDoc.SelectSingleNode("rss")
+            If Not (xmlRssRoot Is Nothing) Then
                 ' Should be RSS 2.0, we already checked
                 xmlNews = rssNewDoc.SelectSingleNode("rss/channel/title")
             Else
@@ -157,19 +157,19 @@ Public Class frmAddChannel
                 ' RSS 1.0 is matched by namespace URI under an RDF root; the prefixes only name
                 ' those URIs for this manager.
                 If rssNewDoc.SelectSingleNode("rdf:RDF/rss:channel", xnmRSS1Manager) Is Nothing Then
-                    Dim xnmRSS0Manager As New XmlNamespaceManager(rssNewDoc.NameTable)
-                    xnmRSS0Manager.AddNamespace("atom", "http://purl.org/atom/ns#")
+                    Dim atom03NsManager As New XmlNamespaceManager(rssNewDoc.NameTable)
+                    atom03NsManager.AddNamespace("atom", "http://purl.org/atom/ns#")
                     ' The Atom 0.3 namespace is tried first, then Atom 1.0.
-                    xmlAtom = rssNewDoc.SelectSingleNode("atom:feed/atom:title", xnmRSS0Manager)
+                    xmlAtom = rssNewDoc.SelectSingleNode("atom:feed/atom:title", atom03NsManager)
                     If Not (xmlAtom Is Nothing) Then
-                        GoTo OnYeah
+                        GoTo AddTheChannel
                     Else
                         ' Try RC1 Atom, just in case
-                        Dim xnmRSS02Manager As New XmlNamespaceManager(rssNewDoc.NameTable)
-                        xnmRSS02Manager.AddNamespace("atom", "http://www.w3.org/2005/Atom")
-                        xmlAtom = rssNewDoc.SelectSingleNode("atom:feed/atom:title", xnmRSS02Manager)
+                        Dim atom10NsManager As New XmlNamespaceManager(rssNewDoc.NameTable)
+                        atom10NsManager.AddNamespace("atom", "http://www.w3.org/2005/Atom")
+                        xmlAtom = rssNewDoc.SelectSingleNode("atom:feed/atom:title", atom10NsManager)
                         ' A document with neither Atom title falls through to the format prompt.
-                        If Not (xmlAtom Is Nothing) Then GoTo OnYeah
+                        If Not (xmlAtom Is Nothing) Then GoTo AddTheChannel
                     End If
                 Else
                     xmlNews = rssNewDoc.SelectSingleNode("rdf:RDF/rss:channel/rss:title", xnmRSS1Manager)
@@ -185,7 +185,7 @@ Public Class frmAddChannel
         Else
             MessageBox.Show("Warning: You do not appear to be connected to the internet so the RSS source cannot be checked.", "Not connected", MessageBoxButtons.OK)
         End If
-OnYeah:
+AddTheChannel:
         ' Yay!  channel added
         Dim xmlChannelNode As XmlNode
         xmlChannelNode = xmlSettings.CreateElement("Channel")
@@ -326,41 +326,41 @@ OnYeah:
         ' Resolved against the startup folder so the help file is found whatever the working
         ' directory is.
         Me.HelpProvider.HelpNamespace = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "RSSAggregator.chm")
-        Dim xmlForm As XmlElement
-        xmlForm = xmlSettings.DocumentElement
-        Dim foobar As String
+        Dim xmlRoot As XmlElement
+        xmlRoot = xmlSettings.DocumentElement
+        Dim savedPosition As String
         ' FormTop and FormLeft must exist or this throws; an empty value keeps the default
         ' position. The dialog sits 10 px below and right of the saved position, e.g. "100" gives
         ' 110. A non-numeric value makes CInt throw.
-        foobar = xmlForm.SelectSingleNode("FormTop").InnerText
-        If foobar <> "" Then Me.Top = CInt(foobar) + 10
-        foobar = xmlForm.SelectSingleNode("FormLeft").InnerText
-        If foobar <> "" Then Me.Left = CInt(foobar) + 10
-        xmlForm = Nothing
+        savedPosition = xmlRoot.SelectSingleNode("FormTop").InnerText
+        If savedPosition <> "" Then Me.Top = CInt(savedPosition) + 10
+        savedPosition = xmlRoot.SelectSingleNode("FormLeft").InnerText
+        If savedPosition <> "" Then Me.Left = CInt(savedPosition) + 10
+        xmlRoot = Nothing
 
         ' If we're possibly receiving a named pipe, try to open it
-        Dim chrTextChar As Byte
-        Dim intBytesRead As Byte
-        Dim intBytesSize As Integer
+        Dim replyByte As Byte
+        Dim pipeRequestByte As Byte
+        Dim bytesRead As Integer
         Dim intSuccess As Integer
         Dim intCurrent As Integer
-        intBytesRead = 0
-        intBytesSize = 0
-        ' intBytesRead is the one byte sent as the request and intBytesSize receives the count
+        pipeRequestByte = 0
+        bytesRead = 0
+        ' pipeRequestByte is the one byte sent as the request and bytesRead receives the count
         ' read. Each call sends one byte, gets one byte back and waits up to 1000 ms.
-        intSuccess = CallNamedPipe("\\.\pipe\CITARSSAggregator", intBytesRead, 1, chrTextChar, 1, intBytesSize, 1000)
+        intSuccess = CallNamedPipe("\\.\pipe\CITARSSAggregator", pipeRequestByte, 1, replyByte, 1, bytesRead, 1000)
 
         ' A reply means another instance is passing an address, and it takes the place of any
         ' feeds found in the page.
-        If intSuccess > 0 And intBytesSize > 0 Then
+        If intSuccess > 0 And bytesRead > 0 Then
             ' Talk to the pipe first
-            intBytesRead = 1
+            pipeRequestByte = 1
             comboRSSSource.Text = ""
             ' Reading stops at a zero byte, a failed call or an empty read.
-            Do While chrTextChar <> 0 And intSuccess > 0 And intBytesSize > 0
+            Do While replyByte <> 0 And intSuccess > 0 And bytesRead > 0
                 ' Each byte becomes one character through Chr and the current code page.
-                comboRSSSource.Text = comboRSSSource.Text & Microsoft.VisualBasic.Chr(chrTextChar)
-                intSuccess = CallNamedPipe("\\.\pipe\CITARSSAggregator", intBytesRead, 1, chrTextChar, 1, intBytesSize, 1000)
+                comboRSSSource.Text = comboRSSSource.Text & Microsoft.VisualBasic.Chr(replyByte)
+                intSuccess = CallNamedPipe("\\.\pipe\CITARSSAggregator", pipeRequestByte, 1, replyByte, 1, bytesRead, 1000)
             Loop
             NumberOfSuppliedFeeds = 0
         ElseIf useExternalBrowser = False Then

@@ -102,16 +102,16 @@ Public Class frmAddWeather
             txtCityName.Focus()
             Exit Sub
         End If
-        Dim SearchNodes As XmlNode
+        Dim locNode As XmlNode
         NumberOfLocationIds = 0
         lbCities.Items.Clear()
-        For Each SearchNodes In xmlWeather.DocumentElement.SelectNodes("loc")
-            lbCities.Items.Add(SearchNodes.InnerText)
+        For Each locNode In xmlWeather.DocumentElement.SelectNodes("loc")
+            lbCities.Items.Add(locNode.InnerText)
             ' LocationIds runs parallel to lbCities.Items, so the list must stay unsorted for
             ' SelectedIndex to pick the matching id.
             ReDim Preserve LocationIds(NumberOfLocationIds)
             ' Each loc element must carry an id attribute.
-            LocationIds(NumberOfLocationIds) = SearchNodes.Attributes("id").InnerText
+            LocationIds(NumberOfLocationIds) = locNode.Attributes("id").InnerText
             NumberOfLocationIds += 1
         Next
         ' With no matches the add button stays disabled, so ids from an earlier search cannot be

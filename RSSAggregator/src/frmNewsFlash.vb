@@ -171,7 +171,7 @@ Public Class frmNewsFlash
     ''' Returns False when nothing is left. SuppressAlertSound is True when called from a button.
     ''' </summary>
     Private Function GetNextAlert(ByVal SuppressAlertSound As Boolean) As Boolean
-        Dim xmlChan As Xml.XmlNode, xmlItem As Xml.XmlNode, loctNd As Xml.XmlNode
+        Dim xmlChan As Xml.XmlNode, xmlItem As Xml.XmlNode, xmlLocation As Xml.XmlNode
         Dim numberOfNodes, counter As Integer, lineHeight As Integer, newWidth As Integer
         Dim newHeight As Integer, i As Integer, itemInSet As Boolean
 
@@ -257,14 +257,14 @@ Public Class frmNewsFlash
         Next
 
         'Then see if there's a weather item to deal with...
-        For Each loctNd In xmlSettings.DocumentElement.SelectSingleNode("Weather").ChildNodes
-            If loctNd.SelectSingleNode("Alert") IsNot Nothing Then
+        For Each xmlLocation In xmlSettings.DocumentElement.SelectSingleNode("Weather").ChildNodes
+            If xmlLocation.SelectSingleNode("Alert") IsNot Nothing Then
                 'Disable track/ignore buttons for weather alerts
                 btnIgnore.Enabled = False
                 btnTrack.Enabled = False
 
                 'There's a weather update to be alerted
-                xmlAlertItem = loctNd
+                xmlAlertItem = xmlLocation
                 alertIsFlash = False
 
                 'Configure look of alert
@@ -272,7 +272,7 @@ Public Class frmNewsFlash
                 SetDisplaySettings("NormalAlert")
 
                 'Set caption of alert window
-                capItemTitle.Text = Replace("Weather update for " & loctNd.SelectSingleNode("loc/dnam").InnerText, "&", "&&")
+                capItemTitle.Text = Replace("Weather update for " & xmlLocation.SelectSingleNode("loc/dnam").InnerText, "&", "&&")
 
                 'Adjust the size of the window to a new item if needed
                 AdjustAlertSize()
@@ -525,10 +525,10 @@ FlagItemDone:
     ''' whenever the caption changes size.
     ''' </summary>
     Public Sub AdjustAlertSize()
-        Dim newHeight As Integer
-        newHeight = capItemTitle.Height + capItemTitle.Top * 2 - btnIgnore.Top
-        If newHeight > 0 Then
-            Me.Height = Me.Height + newHeight
+        Dim extraHeight As Integer
+        extraHeight = capItemTitle.Height + capItemTitle.Top * 2 - btnIgnore.Top
+        If extraHeight > 0 Then
+            Me.Height = Me.Height + extraHeight
         End If
         ' The buttons are anchored right, so a narrow window pushes Snooze leftwards. This keeps
         ' its left edge at least as far in as the caption's top margin.
@@ -939,7 +939,7 @@ FlagItemDone:
     End Sub
 
     Private Sub btnShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShow.Click
-        Dim xmlChildNds As Windows.Forms.TreeNodeCollection
+        Dim treeRootNodes As Windows.Forms.TreeNodeCollection
 
         'If item is a download, open it if it's been downloaded
         If btnShow.Text = "Open" Then
@@ -1036,22 +1036,22 @@ HyperLinkFound:
                 Dim NodeFound As Boolean = False
                 'Determine which treeview is useful...
                 If mainForm.MainTab.SelectedIndex = 0 Then
-                    xmlChildNds = mainForm.TreeView.Nodes
+                    treeRootNodes = mainForm.TreeView.Nodes
                 ElseIf mainForm.MainTab.SelectedIndex = 1 Then
-                    xmlChildNds = mainForm.CatTreeView.Nodes
+                    treeRootNodes = mainForm.CatTreeView.Nodes
                 Else
                     ' Neither tree tab is selected, so the last tree tab used is brought back
                     ' before searching it.
                     mainForm.MainTab.SelectedIndex = lastTreeViewUsed
                     If lastTreeViewUsed = 0 Then
-                        xmlChildNds = mainForm.TreeView.Nodes
+                        treeRootNodes = mainForm.TreeView.Nodes
                     Else
-                        xmlChildNds = mainForm.CatTreeView.Nodes
+                        treeRootNodes = mainForm.CatTreeView.Nodes
                     End If
                 End If
                 ' Matches the channel by its plain, trimmed title at the top level or one level
                 ' down, and expands the first match.
-                For Each cTreeNode As TreeNode In xmlChildNds
+                For Each cTreeNode As TreeNode In treeRootNodes
                     If cTreeNode.Text = PlainText(Trim(xmlAlertChannel.Attributes("Title").Value)) Then
                         ' Found the item that we want to expand
                         cTreeNode.Expand()

@@ -540,15 +540,15 @@ Public Class frmNotify
 
     Private Sub Timer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer.Tick
         ' Handle the Tick event
-        Dim desktopPointer As Integer
+        Dim threadDesktopHandle As Integer
         Dim result As Integer
         Const MAXLEN As Integer = 255
         Const UOI_NAME As Integer = 2
         Dim loopCheck As Integer
-        Dim thread1(254) As Byte
+        Dim threadDesktopName(254) As Byte
         Dim nLengthNeeded As Integer
-        Dim thread2 As Integer
-        Dim thread3(254) As Byte
+        Dim inputDesktopHandle As Integer
+        Dim inputDesktopName(254) As Byte
         Dim nLengthNeeded2 As Integer
         Dim theLastInputInfo As LastInputInfo
 
@@ -638,9 +638,9 @@ Public Class frmNotify
         Try
             'The return value is the handle
             'of the calling thread's current desktop.
-            desktopPointer = GetThreadDesktop(AppDomain.GetCurrentThreadId)
-            result = GetUserObjectInformation(desktopPointer, UOI_NAME, thread1(0), MAXLEN, nLengthNeeded)
-            result = CloseDesktop(desktopPointer)
+            threadDesktopHandle = GetThreadDesktop(AppDomain.GetCurrentThreadId)
+            result = GetUserObjectInformation(threadDesktopHandle, UOI_NAME, threadDesktopName(0), MAXLEN, nLengthNeeded)
+            result = CloseDesktop(threadDesktopHandle)
 
 
         Catch ex As Exception
@@ -652,9 +652,9 @@ Public Class frmNotify
         Try
             'The return value is the handle of an open
             'input desktop (or NULL on failure).
-            thread2 = OpenInputDesktop(0, False, 0)
-            result = GetUserObjectInformation(thread2, UOI_NAME, thread3(0), MAXLEN, nLengthNeeded2)
-            result = CloseDesktop(thread2)
+            inputDesktopHandle = OpenInputDesktop(0, False, 0)
+            result = GetUserObjectInformation(inputDesktopHandle, UOI_NAME, inputDesktopName(0), MAXLEN, nLengthNeeded2)
+            result = CloseDesktop(inputDesktopHandle)
 
         Catch ex As Exception
             GoTo afterScreenSaver
@@ -662,11 +662,11 @@ Public Class frmNotify
         End Try
 
         For loopCheck = 0 To 254
-            If thread3(loopCheck) <> thread1(loopCheck) Then
+            If inputDesktopName(loopCheck) <> threadDesktopName(loopCheck) Then
                 Timer.Enabled = True
                 Exit Sub
             Else
-                If thread3(loopCheck) = 0 Then
+                If inputDesktopName(loopCheck) = 0 Then
                     Exit For
                 End If
             End If
@@ -1136,8 +1136,8 @@ afterScreenSaver:
                         .capProgress.Text = "Downloaded " & Format(downloadSoFar, "#,##0") & " bytes of " & Format(downloadSize, "#,##0")
                         ' Get estimate of time till completion
                         ' We have downloaded downloadSoFar bytes in DateDiff(DateInterval.Second, nowTime, Now()) seconds
-                        Dim msSinceStart As Long = DateDiff(DateInterval.Second, nowTime, Now())
-                        Dim expectedSecondsLeft As Integer = CInt(Int((CLng(downloadSize) - downloadSoFar) * (msSinceStart / CLng(downloadSoFar))))
+                        Dim secondsSinceStart As Long = DateDiff(DateInterval.Second, nowTime, Now())
+                        Dim expectedSecondsLeft As Integer = CInt(Int((CLng(downloadSize) - downloadSoFar) * (secondsSinceStart / CLng(downloadSoFar))))
                         Dim minutesLeft As Integer = CInt(Int(expectedSecondsLeft / 60))
                         Dim secondsLeft As Integer = CInt(expectedSecondsLeft - minutesLeft * 60)
                         If minutesLeft > 1 Then

@@ -56,7 +56,7 @@ Public Class frmPasswordEntry
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim xmlChannel, xmlFeedPassword As System.Xml.XmlNode
         Dim xmlEncryptedFeedPassword As System.Xml.XmlNode
-        Dim xmlEncryptedPassword As System.Xml.XmlNode
+        Dim xmlEncryptionPassword As System.Xml.XmlNode
         Dim xmlEncryptedProxyPassword As System.Xml.XmlNode
         Dim xmlElement As System.Xml.XmlElement
         Dim xmlProxyPassword As System.Xml.XmlNode
@@ -86,9 +86,9 @@ Public Class frmPasswordEntry
 
         ' Store the password
         If Not xmlElement.SelectSingleNode("EncryptionPassword") Is Nothing Then xmlElement.RemoveChild(xmlElement.SelectSingleNode("EncryptionPassword"))
-        xmlEncryptedPassword = xmlSettings.CreateElement("EncryptionPassword")
-        xmlEncryptedPassword.InnerText = txtPassword.Text
-        xmlElement.AppendChild(xmlEncryptedPassword)
+        xmlEncryptionPassword = xmlSettings.CreateElement("EncryptionPassword")
+        xmlEncryptionPassword.InnerText = txtPassword.Text
+        xmlElement.AppendChild(xmlEncryptionPassword)
 
         ' Decrypt the proxy password, if used
         If Not xmlElement.SelectSingleNode("Proxy/EncryptedProxyPassword") Is Nothing Then

@@ -20,7 +20,7 @@ Public Class frmRecategorise
         Dim fntUI As System.Drawing.Font        'UI font
         Dim node As Xml.XmlNode
         Dim i As Integer
-        Dim categoryBuffer As String
+        Dim channelCategory As String
 
         'Use the UI font
         If System.Environment.OSVersion.Version.Major >= 6 Then 'Check if we're running on Windows Vista or higher -> Segoe UI
@@ -47,10 +47,10 @@ Public Class frmRecategorise
         For Each node In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
             ' Get the category as a variable
             If Not node.SelectSingleNode("Category") Is Nothing Then
-                categoryBuffer = node.SelectSingleNode("Category").InnerText
-                If categoryBuffer = "" Then categoryBuffer = "Uncategorised"
+                channelCategory = node.SelectSingleNode("Category").InnerText
+                If channelCategory = "" Then channelCategory = "Uncategorised"
             Else
-                categoryBuffer = "Uncategorised"
+                channelCategory = "Uncategorised"
                 ' Create the category element
                 Dim elemCat As Xml.XmlElement = xmlSettings.CreateElement("Category")
                 ' The shared settings change during load: a channel without a Category gets an
@@ -62,10 +62,10 @@ Public Class frmRecategorise
             ' Names are compared without case, and the first spelling wins. With "News" then
             ' "NEWS", only "News" is added.
             For y = 0 To comboCategory.Items.Count - 1
-                If UCase(comboCategory.Items.Item(y)) = UCase(categoryBuffer) Then GoTo Branch1
+                If UCase(comboCategory.Items.Item(y)) = UCase(channelCategory) Then GoTo CategoryAlreadyListed
             Next
-            comboCategory.Items.Add(categoryBuffer)
-Branch1:
+            comboCategory.Items.Add(channelCategory)
+CategoryAlreadyListed:
         Next
 
     End Sub

@@ -59,11 +59,11 @@ Partial Public Class frmSnoozeUntil
     Private Sub rbToday_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbToday.CheckedChanged
         If rbToday.Checked Then
             'Check first that there is at least 5 minutes left in today
-            Dim dftToday As New TimeSpan
-            dftToday = Today.AddDays(1).Subtract(Now())
+            Dim timeLeftToday As New TimeSpan
+            timeLeftToday = Today.AddDays(1).Subtract(Now())
             ' With five minutes or less left before midnight, the spin box shows 5 instead. At
             ' 22:30 it would show 90.
-            If dftToday.TotalMinutes > 5 Then
+            If timeLeftToday.TotalMinutes > 5 Then
                 ' The remaining minutes never exceed 1440, the spin box maximum. A value outside 1
                 ' to 1440 would throw.
                 nupdSnoozeMinutes.Value = Today.AddDays(1).Subtract(Now()).TotalMinutes
@@ -148,8 +148,8 @@ Partial Public Class frmSnoozeUntil
         ' For an active pause, show the remaining minutes, and never less than 5.
         If snoozeUntil > Now() Then
             labStatus.Text = "Snoozing until:" & vbCrLf & "    " & Format(snoozeUntil, "HH:mm")
-            Dim dtSnoozeDate As System.TimeSpan = snoozeUntil.Subtract(Now())
-            If dtSnoozeDate.TotalMinutes > 5 Then
+            Dim snoozeTimeLeft As System.TimeSpan = snoozeUntil.Subtract(Now())
+            If snoozeTimeLeft.TotalMinutes > 5 Then
                 nupdSnoozeMinutes.Value = snoozeUntil.Subtract(Now()).TotalMinutes
             Else
                 nupdSnoozeMinutes.Value = 5
