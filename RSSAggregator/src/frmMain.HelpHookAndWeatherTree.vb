@@ -41,10 +41,10 @@ Partial Public Class frmMain
 
     Private Sub ToolBar_ButtonDropDown(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles ToolBar.ButtonDropDown
         Try
-            Dim sizePct As Integer = 0
+            Dim zoomLevel As Integer = 0
             ' Queries the current zoom: the input is empty and the level comes back through the
-            ' last argument, which VB copies into sizePct after the call.
-            Browser.ExecWB(SHDocVw.OLECMDID.OLECMDID_ZOOM, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, DBNull.Value, sizePct)
+            ' last argument, which VB copies into zoomLevel after the call.
+            Browser.ExecWB(SHDocVw.OLECMDID.OLECMDID_ZOOM, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, DBNull.Value, zoomLevel)
 
             ' All items are cleared first so that at most one is checked after the Select.
             tbSize0.Checked = False
@@ -55,7 +55,7 @@ Partial Public Class frmMain
 
             ' Levels 0 to 4 map to tbSize0 to tbSize4. Any other value leaves every size item
             ' unchecked.
-            Select Case (sizePct)
+            Select Case (zoomLevel)
                 Case 0
                     tbSize0.Checked = True
                 Case 1

@@ -202,7 +202,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub mnuVStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuVStop.Click
-        Dim MenuNode As XmlNode
+        Dim newSettingNode As XmlNode
         Dim xmlSubNode As XmlElement
 
         xmlSubNode = xmlSettings.DocumentElement
@@ -225,8 +225,8 @@ Partial Public Class frmMain
             ' If the alert has specifically been suppressed, remember this
             If xmlSubNode.SelectSingleNode("DisableAlerts") Is Nothing Then
                 ' Add the setting
-                MenuNode = xmlSettings.CreateElement("DisableAlerts")
-                xmlSubNode.AppendChild(MenuNode)
+                newSettingNode = xmlSettings.CreateElement("DisableAlerts")
+                xmlSubNode.AppendChild(newSettingNode)
             End If
         End If
         xmlSubNode = Nothing
@@ -350,14 +350,14 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strSize As String
+        Dim strFormValue As String
 
         Dim prefFontFamily As FontFamily
         Dim prefFontStyle As FontStyle
         Dim Err As Exception
         Dim vNewFont As Object
 
-        Dim MenuNode As XmlNode
+        Dim newSettingNode As XmlNode
         Dim xmlSubNode As XmlElement
 
         mainForm = Me
@@ -407,45 +407,45 @@ Partial Public Class frmMain
             WindowState = FormWindowState.Maximized
         Else
             ' Start of Windows Postioning
-            strSize = xmlSubNode.SelectSingleNode("FormWidth").InnerText
+            strFormValue = xmlSubNode.SelectSingleNode("FormWidth").InnerText
             ' Empty values leave the designer size unchanged.
-            If strSize <> "" Then
-                Me.Width = CInt(strSize)
+            If strFormValue <> "" Then
+                Me.Width = CInt(strFormValue)
             End If
 
             ' Set Height and controls
-            strSize = xmlSubNode.SelectSingleNode("FormHeight").InnerText
-            If strSize <> "" Then
-                Me.Height = CInt(strSize)
+            strFormValue = xmlSubNode.SelectSingleNode("FormHeight").InnerText
+            If strFormValue <> "" Then
+                Me.Height = CInt(strFormValue)
             End If
 
             ' set Top and Left
-            strSize = xmlSubNode.SelectSingleNode("FormTop").InnerText
-            If strSize <> "" Then
+            strFormValue = xmlSubNode.SelectSingleNode("FormTop").InnerText
+            If strFormValue <> "" Then
                 ' Negative positions are clamped to 0 so the window cannot open with its top or
                 ' left edge off screen. For example, "-20" gives 0.
-                If CLng(strSize) < 0 Then
+                If CLng(strFormValue) < 0 Then
                     Me.Top = 0
                 Else
-                    Me.Top = CInt(strSize)
+                    Me.Top = CInt(strFormValue)
                 End If
             End If
 
-            strSize = xmlSubNode.SelectSingleNode("FormLeft").InnerText
-            If strSize <> "" Then
-                If CLng(strSize) < 0 Then
+            strFormValue = xmlSubNode.SelectSingleNode("FormLeft").InnerText
+            If strFormValue <> "" Then
+                If CLng(strFormValue) < 0 Then
                     Me.Left = 0
                 Else
-                    Me.Left = CInt(strSize)
+                    Me.Left = CInt(strFormValue)
                 End If
             End If
         End If
 
-        strSize = xmlSubNode.SelectSingleNode("FormSplitterLeft").InnerText
-        If strSize <> "" Then
+        strFormValue = xmlSubNode.SelectSingleNode("FormSplitterLeft").InnerText
+        If strFormValue <> "" Then
             ' The tab width is saved as the splitter position, so restoring it puts the splitter
             ' back where it was.
-            MainTab.Width = CInt(strSize)
+            MainTab.Width = CInt(strFormValue)
         End If
 
         FixFPU()
@@ -509,8 +509,8 @@ Partial Public Class frmMain
         ' Load the current treeview display status:
         If xmlSubNode.SelectSingleNode("TreeView") Is Nothing Then
             ' Add the setting
-            MenuNode = xmlSettings.CreateElement("TreeView")
-            xmlSubNode.AppendChild(MenuNode)
+            newSettingNode = xmlSettings.CreateElement("TreeView")
+            xmlSubNode.AppendChild(newSettingNode)
 
             ' Set the tab to MAIN
             MainTab.SelectedIndex = 0

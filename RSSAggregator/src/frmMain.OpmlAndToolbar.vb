@@ -9,8 +9,8 @@ Partial Public Class frmMain
 
     Private Sub mnuFExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFExport.Click
 
-        Dim sCatBF As Boolean = False
-        Dim sDateBF As Boolean = False
+        Dim blnIncludeCategories As Boolean = False
+        Dim blnExportAll As Boolean = False
 
         Dim iCatCount As Integer
         Dim iThisCat As Integer
@@ -20,12 +20,12 @@ Partial Public Class frmMain
         Dim atrChild As XmlAttribute
         Dim nodRoot As XmlNode
         Dim xmlDest As XmlDocument
-        Dim strLine As String
+        Dim strTitle As String
         Dim nodOPMLTitle As XmlNode
 
         Dim iCat As Integer
 
-        Dim sCatOutline As Boolean
+        Dim blnCategoryOutlineAdded As Boolean
 
         Dim nodCat As XmlNode
 
@@ -45,12 +45,12 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        strLine = ""
-        strLine = InputBox("Please provide a title for your output file.  Leave blank to cancel your request.", "Create OPML file", "RSS Aggregator Channels " & Format(Now(), "d MMMM yyyy"))
+        strTitle = ""
+        strTitle = InputBox("Please provide a title for your output file.  Leave blank to cancel your request.", "Create OPML file", "RSS Aggregator Channels " & Format(Now(), "d MMMM yyyy"))
 
         ' InputBox returns an empty string for Cancel as well as for a blank title, so both abort
         ' before any file is written.
-        If strLine = "" Then
+        If strTitle = "" Then
             Exit Sub
         End If
 
@@ -60,7 +60,7 @@ Partial Public Class frmMain
                 If Trim(itmList.SelectSingleNode("Category").InnerText) <> "" Then
                     'There is an entry here.  Ask whether the user wants to include them
                     If MessageBox.Show("Do you want to include categories in your export file?", "Include categories?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                        sCatBF = True
+                        blnIncludeCategories = True
                         For Each nodRoot In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
                             If Not nodRoot.SelectSingleNode("Category") Is Nothing Then
                                 sThisCat = Trim(nodRoot.SelectSingleNode("Category").InnerText)
@@ -108,28 +108,28 @@ CategoryCheckedOK:
         itmList = xmlDest.CreateElement("head")
         xmlDest.DocumentElement.AppendChild(itmList)
         nodOPMLTitle = xmlDest.CreateElement("title")
-        nodOPMLTitle.InnerText = strLine
+        nodOPMLTitle.InnerText = strTitle
         xmlDest.DocumentElement.SelectSingleNode("head").AppendChild(nodOPMLTitle)
 
         itmList = xmlDest.CreateElement("body")
         xmlDest.DocumentElement.AppendChild(itmList)
 
-        ' Yes sets sDateBF, which means every channel is exported with no per-channel question.
+        ' Yes sets blnExportAll, which means every channel is exported with no per-channel question.
         If MessageBox.Show("Do you want to export all channels without any further prompting?" & vbCrLf & _
            "If not, you will be asked whether you want to export each channel individually.", _
            "Export all?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-            sDateBF = True
+            blnExportAll = True
         Else
-            sDateBF = False
+            blnExportAll = False
         End If
         nodRoot = xmlDest.DocumentElement.SelectSingleNode("body")
 
-        If sCatBF Then
+        If blnIncludeCategories Then
             ' Channels are emitted grouped in sorted category order. Each category scans the full
             ' channel list, so the work grows with categories times channels.
             For iCat = 0 To iCatCount - 1
                 ' Reset for each category so every group gets its own outline.
-                sCatOutline = False
+                blnCategoryOutlineAdded = False
                 For Each itmList In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
                     sThisCat = "ZZZZZZZZZZ"
                     If Not itmList.SelectSingleNode("Category") Is Nothing Then
@@ -140,7 +140,7 @@ CategoryCheckedOK:
                     If UCase(sThisCat) = UCase(strCat(iCat)) Then
                         ' OrElse skips the prompt when exporting everything. Any answer other than
                         ' No exports the channel.
-                        If sDateBF OrElse MessageBox.Show("Do you want to export channel " & itmList.Attributes("Title").Value & "?", "Export this channel?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.No Then
+                        If blnExportAll OrElse MessageBox.Show("Do you want to export channel " & itmList.Attributes("Title").Value & "?", "Export this channel?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.No Then
 
                             'We want to record this channel
                             If sThisCat = "ZZZZZZZZZZ" Then
@@ -149,7 +149,7 @@ CategoryCheckedOK:
                             ' The category outline is created only when its first channel is
                             ' actually exported, so declining every channel in a category leaves
                             ' no empty group in the file.
-                            If sCatOutline = False Then
+                            If blnCategoryOutlineAdded = False Then
                                 nodCat = xmlDest.CreateElement("outline")
                                 atrChild = xmlDest.CreateAttribute("text")
                                 atrChild.Value = sThisCat
@@ -166,7 +166,7 @@ CategoryCheckedOK:
                                 nodCat.Attributes.Append(atrChild)
                                 xmlDest.DocumentElement.SelectSingleNode("body").AppendChild(nodCat)
 
-                                sCatOutline = True
+                                blnCategoryOutlineAdded = True
                             End If
 
                             nodRoot = xmlDest.CreateElement("outline")
@@ -205,7 +205,7 @@ CategoryCheckedOK:
         Else
             'Process the channels
             For Each itmList In xmlSettings.DocumentElement.SelectSingleNode("Channels").ChildNodes
-                If sDateBF OrElse MessageBox.Show("Do you want to export channel " & itmList.Attributes("Title").Value & "?", "Export this channel?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.No Then
+                If blnExportAll OrElse MessageBox.Show("Do you want to export channel " & itmList.Attributes("Title").Value & "?", "Export this channel?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.No Then
 
                     nodRoot = xmlDest.CreateElement("outline")
                     'add the always-needed type parameter
@@ -250,8 +250,8 @@ CategoryCheckedOK:
         Dim atrChild As XmlAttribute
         Dim nodRoot As XmlNode
         Dim xmlSource As XmlDocument
-        Dim sStartOK As Boolean
-        Dim sExists As Boolean
+        Dim blnChannelsFound As Boolean
+        Dim blnAlreadySubscribed As Boolean
         Dim strXMLName As String
         Dim strTitle As String
         Dim ioStream As Stream
@@ -321,7 +321,7 @@ CategoryCheckedOK:
             Exit Sub
         End If
 
-        sStartOK = False
+        blnChannelsFound = False
         ' This validation pass runs before anything is added. An outline with neither feed URL
         ' spelling and no child outline aborts the whole import, while grouping outlines that
         ' contain other outlines are allowed. XML attribute names are case-sensitive, so both
@@ -329,10 +329,10 @@ CategoryCheckedOK:
         For Each itmList In xmlSource.GetElementsByTagName("outline")
             'Check for the feed link
             If Not itmList.Attributes("xmlurl") Is Nothing AndAlso itmList.Attributes("xmlurl").Value <> "" Then
-                sStartOK = True
+                blnChannelsFound = True
             ElseIf Not itmList.Attributes("xmlUrl") Is Nothing AndAlso itmList.Attributes("xmlUrl").Value <> "" Then
                 'He...wrong case for attribute label...
-                sStartOK = True
+                blnChannelsFound = True
             ElseIf itmList.SelectSingleNode("outline") Is Nothing Then
                 'No source file.  Not much point us continuing then...
                 'Invalid file - outline type must be rss, containing an xmlurl attribute
@@ -343,21 +343,21 @@ CategoryCheckedOK:
 
         ' Reached when every outline is a grouping node without a feed URL, or when the body holds
         ' no outlines at all.
-        If Not sStartOK Then
+        If Not blnChannelsFound Then
             'No channels.  Nothing to do
             MessageBox.Show("No channel descriptions found.  There is nothing to do.", "Nothing to do", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
 
         'Start processing.
-        sStartOK = False
+        blnChannelsFound = False
         ' GetElementsByTagName returns outline elements at every depth in document order, so
         ' channels nested inside category outlines are reached too. The category outlines
         ' themselves carry no feed URL and are passed over.
         For Each itmList In xmlSource.GetElementsByTagName("outline")
             'Got the main file title.  Now find the feed URL.
             'If we havent got it, we reject that item.
-            sExists = False
+            blnAlreadySubscribed = False
             strXMLName = ""
             'Caseless compare doesnt exist for attribute values...
             If Not itmList.Attributes("xmlurl") Is Nothing AndAlso itmList.Attributes("xmlurl").Value <> "" Then
@@ -386,12 +386,12 @@ CategoryCheckedOK:
                     ' line raises an exception.
                     If UCase(nodRoot.SelectSingleNode("xmlURL").InnerText) = UCase(strXMLName) Then
                         MessageBox.Show("You already have channel: " & strTitle & ".  This channel dropped from the input file.", "Channel skipped", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                        sExists = True
+                        blnAlreadySubscribed = True
                         Exit For
                     End If
                 Next
 
-                If Not sExists Then
+                If Not blnAlreadySubscribed Then
                     'OK so we have got the xml, the title and it is not in the list.
                     'Ask the user if he/she wants this one
                     If MessageBox.Show("Do you want to add channel: " & strTitle & "?", "Confirm channel", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
@@ -473,14 +473,14 @@ CategoryCheckedOK:
                                 End If
                             End If
                             'Indicate that something is to change
-                            sStartOK = True
+                            blnChannelsFound = True
                         End With
                     End If
                 End If
             End If
         Next
 
-        If sStartOK Then
+        If blnChannelsFound Then
             'We have imported something...
             MessageBox.Show("The channels you requested have been added.  They have been created with default settings." & vbCrLf & "You can change those settings by going to the 'Options' screen." & vbCrLf & "The channels currently have no items.  They will be updated from the RSS source shortly.", "Channel added", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -562,18 +562,18 @@ CategoryCheckedOK:
                     CreateWebLink()
                 Case 4
                     Try
-                        Dim lngSize As Integer
-                        lngSize = 0
-                        ' Reads the current zoom level (0 to 4) into lngSize, then sets the next
+                        Dim zoomLevel As Integer
+                        zoomLevel = 0
+                        ' Reads the current zoom level (0 to 4) into zoomLevel, then sets the next
                         ' one: 0 to 1, 1 to 2, 2 to 3, 3 to 4, and 4 wraps to 0.
-                        Browser.ExecWB(SHDocVw.OLECMDID.OLECMDID_ZOOM, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, System.DBNull.Value, lngSize)
+                        Browser.ExecWB(SHDocVw.OLECMDID.OLECMDID_ZOOM, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, System.DBNull.Value, zoomLevel)
                         'Having retrieved the size, we need to check the appropriate menu
                         tbSize0.Checked = False
                         tbSize1.Checked = False
                         tbSize2.Checked = False
                         tbSize3.Checked = False
                         tbSize4.Checked = False
-                        Select Case lngSize
+                        Select Case zoomLevel
                             Case 0
                                 Browser.ExecWB(SHDocVw.OLECMDID.OLECMDID_ZOOM, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, 1, System.DBNull.Value)
                                 tbSize1.Checked = True

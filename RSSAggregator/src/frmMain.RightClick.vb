@@ -375,8 +375,8 @@ Partial Public Class frmMain
     ''' clicked folder's text.
     ''' </summary>
     Private Sub RightClickRenameCategory(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim clickedForm As Form = New frmRecategorise
-        If clickedForm.ShowDialog() = DialogResult.OK Then
+        Dim recategoriseForm As Form = New frmRecategorise
+        If recategoriseForm.ShowDialog() = DialogResult.OK Then
             ' Nothing is rewritten when the new name equals the old one. The tree is still
             ' refreshed.
             If clickedTreeViewNode.Text <> exchangeCategory Then
@@ -398,14 +398,14 @@ Partial Public Class frmMain
         End If
         ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here on
         ' both the OK and the cancel paths.
-        clickedForm.Dispose()
+        recategoriseForm.Dispose()
     End Sub
     ''' <summary>
     ''' This moves the clicked channel to the category in exchangeCategory.
     ''' </summary>
     Private Sub RightClickChangeCategory(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim clickedForm As Form = New frmRecategorise
-        If clickedForm.ShowDialog() = DialogResult.OK Then
+        Dim recategoriseForm As Form = New frmRecategorise
+        If recategoriseForm.ShowDialog() = DialogResult.OK Then
             ' Start the rename process.  Find the xmlnode
             Dim thisNode As XmlNode = GetNodeFromTreeNode(clickedTreeViewNode)
             Dim valueNode As XmlNode
@@ -426,7 +426,7 @@ Partial Public Class frmMain
                 RefreshCatTreeView(CatTreeView, True)
             End If
         End If
-        clickedForm.Dispose()
+        recategoriseForm.Dispose()
     End Sub
     Private Sub RightClickHelp(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The help file is looked up next to the executable and opens at the Navigating.htm topic.

@@ -279,7 +279,7 @@ Partial Public Class frmMain
 
     Private Sub Browser_DocumentComplete(ByVal sender As System.Object, ByVal e As AxSHDocVw.DWebBrowserEvents2_DocumentCompleteEvent) Handles Browser.DocumentComplete
         Dim chanNumber, itemNumber As Integer
-        Dim channelNode, itemNode, enclosureNode As XmlNode
+        Dim channelNode, itemNode, siblingItemNode As XmlNode
         Dim foundNew As Boolean
         Dim parentTreeNode, childTreeNode As TreeNode
 
@@ -304,12 +304,12 @@ Partial Public Class frmMain
                         End If
                         ' check if that's all for this channel, and then sort out the colours on the channel node
                         foundNew = False
-                        For Each enclosureNode In channelNode.SelectSingleNode("Items").ChildNodes
-                            If enclosureNode.SelectSingleNode("Status").InnerText = "New" OrElse _
-                               enclosureNode.SelectSingleNode("Status").InnerText = "Change" Then
+                        For Each siblingItemNode In channelNode.SelectSingleNode("Items").ChildNodes
+                            If siblingItemNode.SelectSingleNode("Status").InnerText = "New" OrElse _
+                               siblingItemNode.SelectSingleNode("Status").InnerText = "Change" Then
                                 foundNew = True
                             End If
-                        Next enclosureNode
+                        Next siblingItemNode
                         If foundNew = False Then
                             If Not GetChannelTreeNodeFromNode(chanNumber) Is Nothing Then
                                 GetChannelTreeNodeFromNode(chanNumber).ImageIndex = 4

@@ -360,19 +360,19 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub RightClickWebSiteOpen(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim WebSite As String = ""
+        Dim enclosureUrl As String = ""
         ' Any failure here, such as no Enclosure or no "URL" attribute (XML names are
-        ' case-sensitive), leaves WebSite empty. That empty value is reported as a missing
+        ' case-sensitive), leaves enclosureUrl empty. That empty value is reported as a missing
         ' enclosure.
-        Try : WebSite = _Module.GetNodeFromTreeNode(clickedTreeViewNode).SelectSingleNode("Enclosure").Attributes.ItemOf("URL").InnerText
+        Try : enclosureUrl = _Module.GetNodeFromTreeNode(clickedTreeViewNode).SelectSingleNode("Enclosure").Attributes.ItemOf("URL").InnerText
         Catch exp As Exception
         End Try
-        If WebSite.Trim = "" Then
+        If enclosureUrl.Trim = "" Then
             MessageBox.Show("There is no enclosure associated with the item you selected.  There appears to be a problem with the feed.", "Missing enclosure", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             Try
                 'Use default way of opening
-                OpenWebLink(WebSite.Trim)
+                OpenWebLink(enclosureUrl.Trim)
             Catch exp As Exception
                 MessageBox.Show("Problem opening the enclosure provided by the feed supplier." & ControlChars.CrLf & "Problem is: " & exp.Message, "Web page problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
@@ -509,11 +509,11 @@ Partial Public Class frmMain
             SubNode = currentXmlNode.SelectSingleNode("Download")
             'now see if the file is present and if so get rid of it
             If Not SubNode.SelectSingleNode("FullFileName") Is Nothing Then
-                Dim thisFileName As System.IO.FileInfo = New System.IO.FileInfo(SubNode.SelectSingleNode("FullFileName").InnerText)
-                If thisFileName.Exists Then
+                Dim downloadedFile As System.IO.FileInfo = New System.IO.FileInfo(SubNode.SelectSingleNode("FullFileName").InnerText)
+                If downloadedFile.Exists Then
                     'check and, if OK, delete the file
-                    If MessageBox.Show("Do you want to delete downloaded file:" & ControlChars.CrLf & thisFileName.FullName & " ?", "Delete downloaded file?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                        Try : thisFileName.Delete()
+                    If MessageBox.Show("Do you want to delete downloaded file:" & ControlChars.CrLf & downloadedFile.FullName & " ?", "Delete downloaded file?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+                        Try : downloadedFile.Delete()
                         Catch exp As Exception
                             ' Answering No leaves the XML untouched. Answering Yes carries on and
                             ' removes the record even though the file is still there.

@@ -25,7 +25,7 @@ Partial Public Class frmSettings
         Dim nodTemp As XmlNode
         Dim nodTitle As XmlNode
         Dim nodLink As XmlNode
-        Dim cnodTitle As XmlNode
+        Dim nodAtomTitle As XmlNode
         Dim myHttpWebRequest As HttpWebRequest
 
         If txtRSSSource.Text = "" Then
@@ -182,7 +182,7 @@ Partial Public Class frmSettings
                         Cursor.Current = Cursors.Default
                         Return False
                     End If
-                    ' Jumping straight to the save means nodTitle and cnodTitle stay Nothing, so
+                    ' Jumping straight to the save means nodTitle and nodAtomTitle stay Nothing, so
                     ' the stored title and link are left as they were.
                     GoTo StartChannelXMLAlteration
                 End Try
@@ -249,7 +249,7 @@ Partial Public Class frmSettings
                         ' Atom 0.3 namespace is tried first, and the Atom 1.0 namespace follows
                         ' below if no title is found.
                         myNsMgrAtom.AddNamespace("atom", "http://purl.org/atom/ns#")
-                        cnodTitle = objHttpWebResponseXML.SelectSingleNode("atom:feed/atom:title", myNsMgrAtom)
+                        nodAtomTitle = objHttpWebResponseXML.SelectSingleNode("atom:feed/atom:title", myNsMgrAtom)
                         Dim strAtomURL As String = ""
                         ' Only the first link with rel="alternate" is taken. Links without a rel
                         ' attribute are skipped.
@@ -261,10 +261,10 @@ Partial Public Class frmSettings
                                 End If
                             End If
                         Next
-                        If cnodTitle Is Nothing Then
+                        If nodAtomTitle Is Nothing Then
                             Dim myNsMgrAtom1_0 As New XmlNamespaceManager(objHttpWebResponseXML.NameTable)
                             myNsMgrAtom1_0.AddNamespace("atom", "http://www.w3.org/2005/Atom")
-                            cnodTitle = objHttpWebResponseXML.SelectSingleNode("atom:feed/atom:title", myNsMgrAtom1_0)
+                            nodAtomTitle = objHttpWebResponseXML.SelectSingleNode("atom:feed/atom:title", myNsMgrAtom1_0)
                             ' Cleared so a link found under the other namespace is not kept.
                             strAtomURL = ""
                             For Each nodAtomLink As XmlNode In objHttpWebResponseXML.SelectNodes("atom:feed/atom:link", myNsMgrAtom1_0)
@@ -276,10 +276,10 @@ Partial Public Class frmSettings
                                 End If
                             Next
                         End If
-                        If cnodTitle Is Nothing Then
+                        If nodAtomTitle Is Nothing Then
                             capTitle.Text = "No title"
                         Else
-                            capTitle.Text = GetAtomContent(cnodTitle, True)
+                            capTitle.Text = GetAtomContent(nodAtomTitle, True)
                         End If
                         capLink.Text = strAtomURL
                         ' Atom feeds bypass the title/link check below, so they never raise the
@@ -339,7 +339,7 @@ StartChannelXMLAlteration:
             ' node found. After a skipped check, a failed fetch, an unparsed body or an Atom feed
             ' without a title, the stored values are kept, even though capTitle may show "No
             ' title".
-            If Not (nodTitle Is Nothing) Or Not (cnodTitle Is Nothing) Then
+            If Not (nodTitle Is Nothing) Or Not (nodAtomTitle Is Nothing) Then
                 .Attributes("Title").Value = capTitle.Text
                 If .SelectSingleNode("htmlURL") Is Nothing Then
                     nodTemp = xmlSettings.CreateElement("htmlURL")
@@ -436,14 +436,14 @@ StartChannelXMLAlteration:
                 .SelectSingleNode("UserId").InnerText = txtUserId.Text
                 .SelectSingleNode("Password").InnerText = txtPassword.Text
 
-                Dim strEncryptPassword As String = xmlSettings.DocumentElement.SelectSingleNode("EncryptionOption").InnerText
+                Dim strEncryptionOption As String = xmlSettings.DocumentElement.SelectSingleNode("EncryptionOption").InnerText
                 ' Option 1 only warns; the save continues.
-                If strEncryptPassword = "1" Then
+                If strEncryptionOption = "1" Then
                     MessageBox.Show("Warning: you have not set an encryption password on the 'General settings' tab.  " _
                     & "Your password will not be stored securely." & vbCrLf _
                     & "You should set a password straightaway if there is a risk that anyone else will use this machine or have access to the Aggregator directory.", _
                     "Warning", MessageBoxButtons.OK)
-                ElseIf strEncryptPassword = "2" Then
+                ElseIf strEncryptionOption = "2" Then
                     ' Generated password
                     If Not Encrypt(txtPassword.Text, strResponse, "ENCRYPTION_KEY_PLACEHOLDER") Then
                         ' Returning here leaves the changes already made above in xmlSettings, and
@@ -458,7 +458,7 @@ StartChannelXMLAlteration:
                     End If
                     ' Replaces any earlier encrypted value.
                     .SelectSingleNode("EncryptedPassword").InnerText = strResponse
-                ElseIf strEncryptPassword = "3" Then
+                ElseIf strEncryptionOption = "3" Then
                     ' Session-prompted password
                     If Not Encrypt(txtPassword.Text, strResponse, xmlSettings.DocumentElement.SelectSingleNode("EncryptionPassword").InnerText) Then
                         MessageBox.Show("Problem encrypting the password.  Problem is: " & strResponse, _

@@ -42,7 +42,7 @@ Partial Public Class frmSettings
     ''' The two alert checkboxes exclude each other. Unchecking the other box fires its own handler,
     ''' which leaves this one alone because it is now unchecked, so there is no loop.
     ''' </summary>
-    Private Sub sbAlertDisable_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbAlertDisable.CheckedChanged
+    Private Sub cbAlertDisable_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbAlertDisable.CheckedChanged
 
         '// This sub will handle the checkbox's checked event
 
@@ -87,7 +87,7 @@ Partial Public Class frmSettings
 
     End Sub
 
-    Private Sub cbJustNewsflashes_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbDisableNormalAlerts.CheckedChanged
+    Private Sub cbDisableNormalAlerts_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbDisableNormalAlerts.CheckedChanged
         '// This sub will handle the checkbox's checked event
 
         'Unclick the "cbAlertDisable" checkbox

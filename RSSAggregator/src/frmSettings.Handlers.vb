@@ -4,7 +4,7 @@ Imports System.IO
 Partial Public Class frmSettings
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveExit.Click
+    Private Sub btnSaveExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveExit.Click
         ' The window closes only when the channel settings pass. A failure leaves it open so the
         ' user can correct them.
         If UpdateChannelSettings() Then
@@ -102,12 +102,12 @@ Partial Public Class frmSettings
                 blnMainFontBold = .SelectSingleNode("MainWindow/FontBold").InnerText = "1"
                 blnMainFontItalic = .SelectSingleNode("MainWindow/FontItalic").InnerText = "1"
                 ' FontFamily throws if the named font is not installed.
-                Dim namFont As New FontFamily(sMainFont)
+                Dim famFont As New FontFamily(sMainFont)
                 Dim sty As FontStyle
                 ' Each style is added at most once, so + gives the same result as Or here.
                 If blnMainFontBold Then sty = sty + FontStyle.Bold
                 If blnMainFontItalic Then sty = sty + FontStyle.Italic
-                Me.btnMainFont.Font = New Font(namFont, sinMainFontSize, sty, GraphicsUnit.Point)
+                Me.btnMainFont.Font = New Font(famFont, sinMainFontSize, sty, GraphicsUnit.Point)
 
                 ' 1 means no encryption, 2 means internal encryption, and any other value means an
                 ' external password. Once encryption is on, the No Encryption option is disabled.
@@ -263,11 +263,11 @@ Partial Public Class frmSettings
                 sinNormFontSize = Val(.SelectSingleNode("NormalAlert/FontSize").InnerText)
                 blnNormFontBold = .SelectSingleNode("NormalAlert/FontBold").InnerText = "1"
                 blnNormFontItalic = .SelectSingleNode("NormalAlert/FontItalic").InnerText = "1"
-                Dim namFont As New FontFamily(sNormFont)
+                Dim famFont As New FontFamily(sNormFont)
                 Dim sty As FontStyle
                 If blnNormFontBold Then sty = sty + FontStyle.Bold
                 If blnNormFontItalic Then sty = sty + FontStyle.Italic
-                Me.btnNormFont.Font = New Font(namFont, sinNormFontSize, sty, GraphicsUnit.Point)
+                Me.btnNormFont.Font = New Font(famFont, sinNormFontSize, sty, GraphicsUnit.Point)
                 nupdNormOpacity.Value = CInt(.SelectSingleNode("NormalAlert/Opacity").InnerText)
 
                 sFlashWindowColour = .SelectSingleNode("FlashAlert/WindowColour").InnerText
@@ -278,12 +278,12 @@ Partial Public Class frmSettings
                 sinFlashFontSize = Val(.SelectSingleNode("FlashAlert/FontSize").InnerText)
                 blnFlashFontBold = .SelectSingleNode("FlashAlert/FontBold").InnerText = "1"
                 blnFlashFontItalic = .SelectSingleNode("FlashAlert/FontItalic").InnerText = "1"
-                namFont = New FontFamily(sFlashFont)
+                famFont = New FontFamily(sFlashFont)
                 ' sty is reset so the previous alert's bold or italic does not carry over.
                 sty = 0
                 If blnFlashFontBold Then sty = sty + FontStyle.Bold
                 If blnFlashFontItalic Then sty = sty + FontStyle.Italic
-                Me.btnFlashFont.Font = New Font(namFont, sinFlashFontSize, sty, GraphicsUnit.Point)
+                Me.btnFlashFont.Font = New Font(famFont, sinFlashFontSize, sty, GraphicsUnit.Point)
                 nupdFlashOpacity.Value = CInt(.SelectSingleNode("FlashAlert/Opacity").InnerText)
 
                 sDownloadWindowColour = .SelectSingleNode("DownloadAlert/WindowColour").InnerText
@@ -294,11 +294,11 @@ Partial Public Class frmSettings
                 sinDownloadFontSize = Val(.SelectSingleNode("DownloadAlert/FontSize").InnerText)
                 blnDownloadFontBold = .SelectSingleNode("DownloadAlert/FontBold").InnerText = "1"
                 blnDownloadFontItalic = .SelectSingleNode("DownloadAlert/FontItalic").InnerText = "1"
-                namFont = New FontFamily(sDownloadFont)
+                famFont = New FontFamily(sDownloadFont)
                 sty = 0
                 If blnDownloadFontBold Then sty = sty + FontStyle.Bold
                 If blnDownloadFontItalic Then sty = sty + FontStyle.Italic
-                Me.btnDownloadFont.Font = New Font(namFont, sinDownloadFontSize, sty, GraphicsUnit.Point)
+                Me.btnDownloadFont.Font = New Font(famFont, sinDownloadFontSize, sty, GraphicsUnit.Point)
                 nupdDownloadOpacity.Value = CInt(.SelectSingleNode("DownloadAlert/Opacity").InnerText)
 
                 Dim sPosition As String = .SelectSingleNode("AlertPosition").InnerText
@@ -431,7 +431,7 @@ Partial Public Class frmSettings
     Private Sub btnMoveUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMoveUp.Click
         Dim xmlChannels As XmlNode
         Dim xmlChannel As XmlNode
-        Dim xmlDelChannel As XmlNode
+        Dim xmlMovedChannel As XmlNode
         Dim iSelectedIndex As Integer
         If ChannelList2.SelectedIndex = 0 Then Exit Sub
         iSelectedIndex = ChannelList2.SelectedIndex
@@ -439,10 +439,10 @@ Partial Public Class frmSettings
         ' Channel[SelectedIndex + 1]. This relies on every child of Channels being a Channel
         ' element in the same order as ChannelList2. For example, selected index 2 takes
         ' Channel[3] and inserts it before Channel[2].
-        xmlDelChannel = xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex + 1, "#0") & "]")
+        xmlMovedChannel = xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex + 1, "#0") & "]")
         ' InsertBefore with a node already in the document moves it instead of copying it, so the
         ' channel count stays the same.
-        xmlSettings.DocumentElement.SelectSingleNode("Channels").InsertBefore(xmlDelChannel, xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex, "#0") & "]"))
+        xmlSettings.DocumentElement.SelectSingleNode("Channels").InsertBefore(xmlMovedChannel, xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex, "#0") & "]"))
         xmlChannels = xmlSettings.DocumentElement.SelectSingleNode("Channels")
         ChannelList2.Items.Clear()
         ChannelList2.BeginUpdate()
@@ -458,14 +458,14 @@ Partial Public Class frmSettings
     Private Sub btnMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMoveDown.Click
         Dim xmlChannels As XmlNode
         Dim xmlChannel As XmlNode
-        Dim xmlDelChannel As XmlNode
+        Dim xmlMovedChannel As XmlNode
         Dim iSelectedIndex As Integer
         If ChannelList2.SelectedIndex = ChannelList2.Items.Count - 1 Then Exit Sub
         iSelectedIndex = ChannelList2.SelectedIndex
-        xmlDelChannel = xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex + 1, "#0") & "]")
+        xmlMovedChannel = xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex + 1, "#0") & "]")
         ' Selected index 1 takes Channel[2] and inserts it after Channel[3], which swaps the two.
         ' The last item was already excluded above, so Channel[n+2] exists.
-        xmlSettings.DocumentElement.SelectSingleNode("Channels").InsertAfter(xmlDelChannel, xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex + 2, "#0") & "]"))
+        xmlSettings.DocumentElement.SelectSingleNode("Channels").InsertAfter(xmlMovedChannel, xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel[" & Format(ChannelList2.SelectedIndex + 2, "#0") & "]"))
         xmlChannels = xmlSettings.DocumentElement.SelectSingleNode("Channels")
         ChannelList2.Items.Clear()
         ChannelList2.BeginUpdate()
@@ -507,7 +507,7 @@ Partial Public Class frmSettings
         dlgColour.Dispose()
     End Sub
 
-    Private Sub btnCancel2_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel2.Click
+    Private Sub btnCancel2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel2.Click
         blnFormClosing = True
         Me.Close()
     End Sub

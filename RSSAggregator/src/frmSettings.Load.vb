@@ -36,7 +36,7 @@ Partial Public Class frmSettings
 
         'Set the size and position of the form
         Dim xmn As XmlNode
-        Dim xmnRule As XmlNode
+        Dim xmnSettingsWindow As XmlNode
         xmn = xmlSettings.DocumentElement()
 
         ' With no saved window the form keeps its designer size and opens 10 pixels below and
@@ -45,14 +45,14 @@ Partial Public Class frmSettings
             Me.Top = mainForm.Top + 10
             Me.Left = mainForm.Left + 10
         Else
-            xmnRule = xmn.SelectSingleNode("SettingsWindow")
-            Me.Width = CInt(xmnRule.SelectSingleNode("FormWidth").InnerText)
-            Me.Height = CInt(xmnRule.SelectSingleNode("FormHeight").InnerText)
-            Me.Top = CInt(xmnRule.SelectSingleNode("FormTop").InnerText)
-            Me.Left = CInt(xmnRule.SelectSingleNode("FormLeft").InnerText)
+            xmnSettingsWindow = xmn.SelectSingleNode("SettingsWindow")
+            Me.Width = CInt(xmnSettingsWindow.SelectSingleNode("FormWidth").InnerText)
+            Me.Height = CInt(xmnSettingsWindow.SelectSingleNode("FormHeight").InnerText)
+            Me.Top = CInt(xmnSettingsWindow.SelectSingleNode("FormTop").InnerText)
+            Me.Left = CInt(xmnSettingsWindow.SelectSingleNode("FormLeft").InnerText)
             ' The saved splitter position is applied as the channel list width.
-            ChannelList.Width = CInt(xmnRule.SelectSingleNode("FormSplitterLeft").InnerText)
-            xmnRule = Nothing
+            ChannelList.Width = CInt(xmnSettingsWindow.SelectSingleNode("FormSplitterLeft").InnerText)
+            xmnSettingsWindow = Nothing
         End If
 
         If rbExternalEncryption.Checked Then
@@ -103,31 +103,31 @@ Partial Public Class frmSettings
 
         'Read the refresh rate overrides published in the provider's own channel
         Dim xmnChannel As XmlNode
-        Dim xmnItems As XmlNode
+        Dim xmnItem As XmlNode
         Dim posStart As Object
         Dim posEnd As Object
-        Dim desc As XmlDocument
+        Dim xmlOverrides As XmlDocument
         Dim xmnFeed As XmlNode
         For Each xmnChannel In xmn.SelectNodes("Channels/Channel")
             ' Overrides come only from a channel whose address contains this text, compared in
             ' lower case.
             If xmnChannel.SelectSingleNode("xmlURL").InnerText.ToLower.IndexOf("www.feedpublisher.example/rssa/channel.xml") >= 0 Then
-                For Each xmnItems In xmnChannel.SelectNodes("Items/Item")
-                    If xmnItems.Attributes("Id").Value = "RefreshRates" Then
-                        posStart = xmnItems.SelectSingleNode("Description").InnerText.IndexOf("<refreshOverrides>")
-                        posEnd = xmnItems.SelectSingleNode("Description").InnerText.IndexOf("</refreshOverrides>")
+                For Each xmnItem In xmnChannel.SelectNodes("Items/Item")
+                    If xmnItem.Attributes("Id").Value = "RefreshRates" Then
+                        posStart = xmnItem.SelectSingleNode("Description").InnerText.IndexOf("<refreshOverrides>")
+                        posEnd = xmnItem.SelectSingleNode("Description").InnerText.IndexOf("</refreshOverrides>")
                         ' Both tags must be found, with the closing tag after the opening one.
                         ' Because the test is greater than zero, an opening tag at the very first
                         ' character is not read.
                         If posStart > 0 And posEnd > 0 And posEnd > posStart Then
-                            desc = New XmlDocument()
+                            xmlOverrides = New XmlDocument()
                             Try
                                 ' The length adds 19, the length of "</refreshOverrides>", so the
                                 ' fragment runs through the closing tag. For example, opening tag
                                 ' at 5 and closing tag at 40 gives a length of 54, ending at
                                 ' character 58.
-                                desc.LoadXml(xmnItems.SelectSingleNode("Description").InnerText.Substring(CInt(posStart), CInt(posEnd - posStart + 19)))
-                                For Each xmnFeed In desc.DocumentElement.SelectNodes("feed")
+                                xmlOverrides.LoadXml(xmnItem.SelectSingleNode("Description").InnerText.Substring(CInt(posStart), CInt(posEnd - posStart + 19)))
+                                For Each xmnFeed In xmlOverrides.DocumentElement.SelectNodes("feed")
                                     ' The array grows by one element per feed. ReDim Preserve
                                     ' copies the array each time, so the cost grows with the
                                     ' number of overrides.
@@ -159,9 +159,9 @@ Partial Public Class frmSettings
     ''' </summary>
     Private Sub ShowChannelDetail()
         Dim xmnChannel As XmlNode
-        Dim xmnNotes As XmlNode
+        Dim xmnFlashPhrase As XmlNode
         Dim xmnAdverts As XmlNode
-        Dim blnNewsflash As Boolean
+        Dim blnFirstLine As Boolean
         Dim I As Integer
 
         ' With no channels, saving and updating are disabled.
@@ -308,27 +308,27 @@ Partial Public Class frmSettings
             End If
 
             'Display flash phrases
-            blnNewsflash = True
+            blnFirstLine = True
             txtFlash.Text = ""
-            For Each xmnNotes In xmnChannel.SelectNodes("FlashPhrase")
-                ' blnNewsflash marks the first phrase so the phrases are joined with CRLF and no
+            For Each xmnFlashPhrase In xmnChannel.SelectNodes("FlashPhrase")
+                ' blnFirstLine marks the first phrase so the phrases are joined with CRLF and no
                 ' leading blank line.
-                If blnNewsflash Then
-                    txtFlash.Text = xmnNotes.InnerText
-                    blnNewsflash = False
+                If blnFirstLine Then
+                    txtFlash.Text = xmnFlashPhrase.InnerText
+                    blnFirstLine = False
                 Else
-                    txtFlash.Text &= ControlChars.CrLf & xmnNotes.InnerText
+                    txtFlash.Text &= ControlChars.CrLf & xmnFlashPhrase.InnerText
                 End If
             Next
 
             'Display advert matching strings
-            blnNewsflash = True
+            blnFirstLine = True
             ' The first-item flag is reused here for the advert strings.
             txtAdvert.Text = ""
             For Each xmnAdverts In xmnChannel.SelectNodes("AdvertMatch")
-                If blnNewsflash Then
+                If blnFirstLine Then
                     txtAdvert.Text = xmnAdverts.InnerText
-                    blnNewsflash = False
+                    blnFirstLine = False
                 Else
                     txtAdvert.Text &= ControlChars.CrLf & xmnAdverts.InnerText
                 End If
