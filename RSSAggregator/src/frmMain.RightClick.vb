@@ -332,7 +332,7 @@ Partial Public Class frmMain
             "Are you sure?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) _
             = Windows.Forms.DialogResult.No Then Return
         ' Delete the channel - this is a drastic action
-        CType(xmlSettings.DocumentElement, XmlNode).SelectSingleNode("Channels").RemoveChild(thisNode)
+        xmlSettings.DocumentElement.SelectSingleNode("Channels").RemoveChild(thisNode)
         ' Refresh the treeview
         If MainTab.SelectedIndex = 0 Then
             RefreshTreeView(TreeView, True)
@@ -384,7 +384,7 @@ Partial Public Class frmMain
                 Dim thisNode As XmlNode
                 ' The match ignores case, as the category tree groups names. Channels without a
                 ' Category element are not touched.
-                For Each thisNode In CType(xmlSettings.DocumentElement, XmlNode).SelectNodes("Channels/Channel/Category")
+                For Each thisNode In xmlSettings.DocumentElement.SelectNodes("Channels/Channel/Category")
                     If UCase(thisNode.InnerText) = UCase(clickedTreeViewNode.Text) Then
                         thisNode.InnerText = exchangeCategory
                     End If

@@ -147,7 +147,7 @@ Partial Public Class frmMain
                                     End If
                                 End If
                             End If
-                        ElseIf Not CType(xmlSettings.DocumentElement, XmlNode).SelectSingleNode("DownloadControl") Is Nothing Then
+                        ElseIf Not xmlSettings.DocumentElement.SelectSingleNode("DownloadControl") Is Nothing Then
                             ' there were items downloading but this is not one of them
                             If IsItemQueued(itemNode) Then
                                 w.Write("      <p><img src=Pixel.gif width=""35"" height=""1"" />This enclosure is queued for downloading.</p>")
@@ -283,12 +283,12 @@ Partial Public Class frmMain
         Dim foundNew As Boolean
         Dim parentTreeNode, childTreeNode As TreeNode
 
-        If CType(xmlSettings.DocumentElement, XmlNode).SelectSingleNode("AutoTrack").InnerText = "1" AndAlso _
+        If xmlSettings.DocumentElement.SelectSingleNode("AutoTrack").InnerText = "1" AndAlso _
             lastURLRequested <> "" Then
 
             ' check for tracking
             chanNumber = 0
-            For Each channelNode In CType(xmlSettings.DocumentElement, XmlNode).SelectNodes("Channels/Channel")
+            For Each channelNode In xmlSettings.DocumentElement.SelectNodes("Channels/Channel")
                 chanNumber = chanNumber + 1
                 itemNumber = 0
                 For Each itemNode In channelNode.SelectSingleNode("Items").ChildNodes

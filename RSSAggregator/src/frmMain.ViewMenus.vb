@@ -260,20 +260,20 @@ nxt:
         Dim savTreeView As TreeView
 
         ' Tabs are matched by name, not index, so reordering tabs does not break this.
-        If CType(MainTab.SelectedTab, System.Windows.Forms.TabPage).Name = "tabRSS" Then
+        If MainTab.SelectedTab.Name = "tabRSS" Then
             savTreeView = TreeView
             RefreshTreeView(savTreeView, False)
             TreeView = savTreeView
             ' Throws if the settings have no TreeView node.
             xmlSettings.DocumentElement.SelectSingleNode("TreeView").InnerText = "Main"
             lastTreeViewUsed = 0    ' main treeview
-        ElseIf CType(MainTab.SelectedTab, System.Windows.Forms.TabPage).Name = "tabCat" Then
+        ElseIf MainTab.SelectedTab.Name = "tabCat" Then
             savTreeView = CatTreeView
             RefreshCatTreeView(savTreeView, False)
             CatTreeView = savTreeView
             xmlSettings.DocumentElement.SelectSingleNode("TreeView").InnerText = "Category"
             lastTreeViewUsed = 1    ' category treeview
-        ElseIf CType(MainTab.SelectedTab, System.Windows.Forms.TabPage).Name = "tabWeather" Then
+        ElseIf MainTab.SelectedTab.Name = "tabWeather" Then
             savTreeView = WeatherTreeView
             RefreshWeatherTreeView(savTreeView)
             WeatherTreeView = savTreeView
@@ -293,13 +293,12 @@ nxt:
         If alertShowing Then
             alertDialog.ShowSnooze()
         Else
-            Dim snfm As frmSnoozeUntil
-            Dim v As DialogResult
+            Dim snoozeForm As frmSnoozeUntil
 
-            snfm = New frmSnoozeUntil
-            v = snfm.ShowDialog()
+            snoozeForm = New frmSnoozeUntil
+            snoozeForm.ShowDialog()
             ' A form shown with ShowDialog is not disposed when it closes, so it is released here.
-            snfm.Dispose()
+            snoozeForm.Dispose()
         End If
 
     End Sub

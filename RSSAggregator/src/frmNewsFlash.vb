@@ -246,7 +246,7 @@ Public Class frmNewsFlash
                             If xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "1" Then
                                 Beep()
                             ElseIf xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "2" Then
-                                AlertBeep(CStr(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText))
+                                AlertBeep(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText)
                             End If
                         End If
 
@@ -293,7 +293,7 @@ Public Class frmNewsFlash
                     If xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "1" Then
                         Beep()
                     ElseIf xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "2" Then
-                        AlertBeep(CStr(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText))
+                        AlertBeep(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText)
                     End If
                 End If
 
@@ -411,7 +411,7 @@ FlagItemDone:
                         If xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "1" Then
                             Beep()
                         ElseIf xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "2" Then
-                            AlertBeep(CStr(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText))
+                            AlertBeep(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText)
                         End If
                     End If
 
@@ -498,7 +498,7 @@ FlagItemDone:
                                 If xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "1" Then
                                     Beep()
                                 ElseIf xmlSettings.DocumentElement.SelectSingleNode("BeepOnAlert").InnerText = "2" Then
-                                    AlertBeep(CStr(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText))
+                                    AlertBeep(xmlSettings.DocumentElement.SelectSingleNode("SoundFile").InnerText)
                                 End If
                             End If
 
@@ -554,7 +554,7 @@ FlagItemDone:
         FixFPU()
 
         'Build font for caption
-        Dim theFontFamily As New System.Drawing.FontFamily(CStr(xmlSettings.DocumentElement.SelectSingleNode(DisplayType).SelectSingleNode("Font").InnerText))
+        Dim theFontFamily As New System.Drawing.FontFamily(xmlSettings.DocumentElement.SelectSingleNode(DisplayType).SelectSingleNode("Font").InnerText)
         Dim theFontStyle As Integer
         If xmlSettings.DocumentElement.SelectSingleNode(DisplayType).SelectSingleNode("FontBold").InnerText = "1" Then
             ' Bold and Italic are separate flag bits, so adding them is the same as combining them
@@ -1118,12 +1118,10 @@ HyperLinkFound:
     ''' <summary>
     ''' _controlfp changes only the bits named in its second argument. Here that is &amp;H10, and
     ''' the first argument also has &amp;H10 set. So the call masks the invalid-operation
-    ''' floating-point exception and leaves the rest of the control word as it was. The returned
-    ''' control word is not used.
+    ''' floating-point exception and leaves the rest of the control word as it was.
     ''' </summary>
     Private Sub FixFPU()
-        Dim Result As Integer
-        Result = _controlfp(_MCW_EW, _EM_INVALID)
+        _controlfp(_MCW_EW, _EM_INVALID)
     End Sub
 
     Private Sub frmNewsFlash_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -389,8 +389,7 @@ Public Class frmNotify
 
     Private Sub HandleThreadException(ByVal Sender As Object, ByVal e As ThreadExceptionEventArgs)
         '  Use this to handle the exception from the main thread.
-        Dim ex As Exception = e.Exception
-        ErrorHandler(ex)
+        ErrorHandler(e.Exception)
     End Sub
 
     Private Sub HandleUnhandledException(ByVal Sender As Object, ByVal SuppliedException As UnhandledExceptionEventArgs)
@@ -754,7 +753,6 @@ afterScreenSaver:
 
     Private Sub DownloaderTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DownloaderTimer.Tick
         ' Handle the Tick event
-        Dim theItemFromPerspective As XmlNode
         Dim alreadyInactive As Boolean
         Dim strBitTorrentCommand As String
 
@@ -811,14 +809,13 @@ afterScreenSaver:
 
                 If Not chiItem.SelectSingleNode("Enclosure") Is Nothing AndAlso chiItem.SelectSingleNode("Enclosure").Attributes("URL").InnerText <> "" Then
                     ' There is a downloadable file
-                    theItemFromPerspective = chiItem
                     ' Check it has not already been downloaded
-                    If theItemFromPerspective.SelectSingleNode("Download") Is Nothing Then
+                    If chiItem.SelectSingleNode("Download") Is Nothing Then
                         ' Not yet downloaded, so apply the download criteria
-                        If Not theItemFromPerspective.SelectSingleNode("Force") Is Nothing Then
+                        If Not chiItem.SelectSingleNode("Force") Is Nothing Then
                             ' Force - download no matter what
                             DownloadFile(theChannel, chiItem, alertDownloadDirectory, strBitTorrentCommand)
-                        ElseIf allowAutomaticDownloads OrElse (theItemFromPerspective.SelectSingleNode("Enclosure").Attributes("Size").InnerText <> "" AndAlso CLng(theItemFromPerspective.SelectSingleNode("Enclosure").Attributes("Size").InnerText) < autoDownloadLimit) Then
+                        ElseIf allowAutomaticDownloads OrElse (chiItem.SelectSingleNode("Enclosure").Attributes("Size").InnerText <> "" AndAlso CLng(chiItem.SelectSingleNode("Enclosure").Attributes("Size").InnerText) < autoDownloadLimit) Then
                             ' We can always download
                             ' File is of a size that we can download
 
@@ -836,7 +833,6 @@ afterScreenSaver:
                         End If
                     End If
 
-                    theItemFromPerspective = Nothing
                     downloadInProgress = False
                     If mainShowing Then
                         mainForm.DownloadStatus.Text = ""
@@ -1137,9 +1133,9 @@ afterScreenSaver:
                         ' Get estimate of time till completion
                         ' We have downloaded downloadSoFar bytes in DateDiff(DateInterval.Second, nowTime, Now()) seconds
                         Dim secondsSinceStart As Long = DateDiff(DateInterval.Second, nowTime, Now())
-                        Dim expectedSecondsLeft As Integer = CInt(Int((CLng(downloadSize) - downloadSoFar) * (secondsSinceStart / CLng(downloadSoFar))))
+                        Dim expectedSecondsLeft As Integer = CInt(Int((downloadSize - downloadSoFar) * (secondsSinceStart / downloadSoFar)))
                         Dim minutesLeft As Integer = CInt(Int(expectedSecondsLeft / 60))
-                        Dim secondsLeft As Integer = CInt(expectedSecondsLeft - minutesLeft * 60)
+                        Dim secondsLeft As Integer = expectedSecondsLeft - minutesLeft * 60
                         If minutesLeft > 1 Then
                             .capTimeToComplete.Text = "Estimated completion in " & minutesLeft.ToString & " minutes and " & secondsLeft.ToString & " seconds"
                         ElseIf minutesLeft = 1 Then

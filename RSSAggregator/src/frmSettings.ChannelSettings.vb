@@ -398,15 +398,15 @@ StartChannelXMLAlteration:
                         ' then shifts by the random minutes. Units other than Weeks, Days and
                         ' Minutes count as hours. The "s" format writes a sortable date and time.
                         nodTemp.InnerText = _
-                            CStr(DateAdd(DateInterval.Minute, intRandomOffset, _
+                            DateAdd(DateInterval.Minute, intRandomOffset, _
                             (DateAdd(DateInterval.Minute, UpdateInterval * CheckDueUnitMultiplier, _
-                            CType(.SelectSingleNode("LastRead").InnerText, Date)))).ToString("s"))
+                            CType(.SelectSingleNode("LastRead").InnerText, Date)))).ToString("s")
                         .AppendChild(nodTemp)
                     Else
                         .SelectSingleNode("CheckDue").InnerText = _
-                            CStr(DateAdd(DateInterval.Minute, intRandomOffset, _
+                            DateAdd(DateInterval.Minute, intRandomOffset, _
                             (DateAdd(DateInterval.Minute, UpdateInterval * CheckDueUnitMultiplier, _
-                            CType(.SelectSingleNode("LastRead").InnerText, Date)))).ToString("s"))
+                            CType(.SelectSingleNode("LastRead").InnerText, Date)))).ToString("s")
 
                     End If
                 End If

@@ -102,7 +102,7 @@ Partial Public Class frmSettings
     ''' already hold all five children, or the writes below fail on Nothing.
     ''' </summary>
     Private Sub frmSettings_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-        Dim xn, xn2 As XmlNode, i As Integer
+        Dim xn, xn2 As XmlNode
         With xmlSettings.DocumentElement
             'Settings Window
             If .SelectSingleNode("SettingsWindow") Is Nothing Then
@@ -137,8 +137,7 @@ Partial Public Class frmSettings
     End Sub
 
     Private Sub FixFPU()
-        Dim prevControl As Integer
-        prevControl = _controlfp(_MCW_EW, _EM_INVALID)
+        _controlfp(_MCW_EW, _EM_INVALID)
     End Sub
 
     Private Structure RefreshRate

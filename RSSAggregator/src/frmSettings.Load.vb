@@ -187,16 +187,16 @@ Partial Public Class frmSettings
             'Channel name
             capTitle.Text = "Title: " & PlainText(xmnChannel.Attributes("Title").Value)
             'Source & Link
-            txtRSSSource.Text = CStr(xmnChannel.SelectSingleNode("xmlURL").InnerText)
+            txtRSSSource.Text = xmnChannel.SelectSingleNode("xmlURL").InnerText
             ' Keeps the address as loaded, before any edit.
             sInitialRSSSourceValue = txtRSSSource.Text
             If Not xmnChannel.SelectSingleNode("htmlURL") Is Nothing Then
-                capLink.Text = CStr(xmnChannel.SelectSingleNode("htmlURL").InnerText)
+                capLink.Text = xmnChannel.SelectSingleNode("htmlURL").InnerText
             Else
                 capLink.Text = ""
             End If
             'Frequency
-            nudFrequency.Text = CStr(xmnChannel.SelectSingleNode("UpdateFrequency").InnerText)
+            nudFrequency.Text = xmnChannel.SelectSingleNode("UpdateFrequency").InnerText
             ' Units are matched case-insensitively. An unknown unit leaves the previous selection
             ' in place.
             s = xmnChannel.SelectSingleNode("UpdateUnit").InnerText.ToLower()
