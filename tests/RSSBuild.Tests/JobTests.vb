@@ -71,6 +71,14 @@ Public Class JobTests
         f.txtImgTitle.Text = "I"
         f.txtImgLink.Text = "http://127.0.0.1/"
         f.txtImgWidth.Text = "100.0"
+        ' A height past Integer's range is only too large: the size question is answered No.
+        f.txtImgHeight.Text = "3000000000"
+        Using answer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(box) box.Text = "Channel error").ToList().ForEach(Sub(box) box.DialogResult = DialogResult.No)
+            answer.Start()
+            Assert.False(CBool(Run(f, "ValidateChannel")))
+        End Using
+        f.txtImgHeight.Text = ""
         Assert.True(CBool(Run(f, "ValidateChannel")))
         Dim x As XmlDocument = Doc(f)
         Assert.Equal("0.91", x.SelectSingleNode("rss/@version").Value)
