@@ -1,5 +1,6 @@
 Imports System.Xml
 Imports System.Text
+Imports System.Web
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
@@ -27,9 +28,9 @@ Partial Public Class frmMain
         w.WriteLine("    <div class=""channelTitle"">")
         w.Write("      <h1>")
         If Not xmlNode.SelectSingleNode("Image/URL") Is Nothing Then
-            w.Write("<a href=""" & xmlNode.SelectSingleNode("Image/Link").InnerText & """>" & _
-                "<img src=""" & xmlNode.SelectSingleNode("Image/URL").InnerText & """ " & _
-                "alt=""" & xmlNode.SelectSingleNode("Image/Title").InnerText & """")
+            w.Write("<a href=""" & HttpUtility.HtmlEncode(xmlNode.SelectSingleNode("Image/Link").InnerText) & """>" & _
+                "<img src=""" & HttpUtility.HtmlEncode(xmlNode.SelectSingleNode("Image/URL").InnerText) & """ " & _
+                "alt=""" & HttpUtility.HtmlEncode(xmlNode.SelectSingleNode("Image/Title").InnerText) & """")
             If Not xmlNode.SelectSingleNode("Image/Height") Is Nothing AndAlso _
                     xmlNode.SelectSingleNode("Image/Height").InnerText <> "" Then _
                         w.Write(" height=""" & String.Format("{0:#0}", Val(xmlNode.SelectSingleNode("Image/Height").InnerText)) & """")
@@ -38,14 +39,14 @@ Partial Public Class frmMain
             w.Write(" /></a>")
         End If
         If xmlNode.SelectSingleNode("htmlURL") Is Nothing OrElse xmlNode.SelectSingleNode("htmlURL").InnerText = "" Then
-            w.WriteLine(xmlNode.Attributes("Title").Value & "</h1>")
+            w.WriteLine(HttpUtility.HtmlEncode(xmlNode.Attributes("Title").Value) & "</h1>")
         Else
-            w.WriteLine("<a href=""" & xmlNode.SelectSingleNode("htmlURL").InnerText & """>" & xmlNode.Attributes("Title").Value & "</a></h1>")
+            w.WriteLine("<a href=""" & HttpUtility.HtmlEncode(xmlNode.SelectSingleNode("htmlURL").InnerText) & """>" & HttpUtility.HtmlEncode(xmlNode.Attributes("Title").Value) & "</a></h1>")
         End If
         w.WriteLine("    </div>")
         w.WriteLine("    <p class=""channelDescription"">" & xmlNode.SelectSingleNode("Description").InnerText & "</p>")
         If Not xmlNode.SelectSingleNode("copyright") Is Nothing _
-           AndAlso xmlNode.SelectSingleNode("copyright").InnerText <> "" Then w.WriteLine("    <p class=""channelCopyright"">" & xmlNode.SelectSingleNode("copyright").InnerText & "</p>")
+           AndAlso xmlNode.SelectSingleNode("copyright").InnerText <> "" Then w.WriteLine("    <p class=""channelCopyright"">" & HttpUtility.HtmlEncode(xmlNode.SelectSingleNode("copyright").InnerText) & "</p>")
         If Not xmlNode.SelectSingleNode("LastRead") Is Nothing OrElse _
                Not xmlNode.SelectSingleNode("CheckDue") Is Nothing Then
             w.Write("    <p class=""channelDates"">")
@@ -94,20 +95,20 @@ Partial Public Class frmMain
                 ' we should include the title or not
                 If itemNode.SelectSingleNode("Link") Is Nothing OrElse itemNode.SelectSingleNode("Link").InnerText = "" Then
                     ' use just description - avoid duplicating title if it is the same as description
-                    If itemNode.SelectSingleNode("Title").InnerText <> itemNode.SelectSingleNode("Description").InnerText Then w.WriteLine("    <h2>" & itemNode.SelectSingleNode("Title").InnerText & "</h2>")
+                    If itemNode.SelectSingleNode("Title").InnerText <> itemNode.SelectSingleNode("Description").InnerText Then w.WriteLine("    <h2>" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Title").InnerText) & "</h2>")
                     w.WriteLine("    " & AddPara(itemNode.SelectSingleNode("Description").InnerText))
                 ElseIf itemNode.SelectSingleNode("Title").InnerText = itemNode.SelectSingleNode("Description").InnerText Then
                     ' use just title as link
                     If InStr(itemNode.SelectSingleNode("Title").InnerText, "<") < 1 Then
-                        w.WriteLine("    <h2><a href=""" & itemNode.SelectSingleNode("Link").InnerText & """>" & itemNode.SelectSingleNode("Title").InnerText & "</a></h2>")
+                        w.WriteLine("    <h2><a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Link").InnerText) & """>" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Title").InnerText) & "</a></h2>")
                     Else
                         ' title is full of HTML tags, trashing the layout
-                        w.WriteLine("    <h2><a href=""" & itemNode.SelectSingleNode("Link").InnerText & """>Link to article</a></h2>")
+                        w.WriteLine("    <h2><a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Link").InnerText) & """>Link to article</a></h2>")
                         w.WriteLine("    " & AddPara(itemNode.SelectSingleNode("Description").InnerText))
                     End If
                 Else
                     ' use both as both are there and neither of them are identical
-                    w.WriteLine("    <h2><a href=""" & itemNode.SelectSingleNode("Link").InnerText & """>" & itemNode.SelectSingleNode("Title").InnerText & "</a></h2>")
+                    w.WriteLine("    <h2><a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Link").InnerText) & """>" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Title").InnerText) & "</a></h2>")
                     w.WriteLine("    " & AddPara(itemNode.SelectSingleNode("Description").InnerText))
                 End If
                 ' now do any enclosures
@@ -115,10 +116,10 @@ Partial Public Class frmMain
                     Dim enclosureNode As XmlNode = itemNode.SelectSingleNode("Enclosure")
                     If enclosureNode.Attributes("URL").InnerText <> "" Then
                         w.WriteLine("    <div class=""enclosure"" >")
-                        w.Write("      <p><a href=""" & enclosureNode.Attributes("URL").InnerText & """")
-                        If enclosureNode.Attributes("Type").InnerText <> "" Then w.Write(" type=""" & enclosureNode.Attributes("Type").InnerText & """")
+                        w.Write("      <p><a href=""" & HttpUtility.HtmlEncode(enclosureNode.Attributes("URL").InnerText) & """")
+                        If enclosureNode.Attributes("Type").InnerText <> "" Then w.Write(" type=""" & HttpUtility.HtmlEncode(enclosureNode.Attributes("Type").InnerText) & """")
                         w.Write("><img src=""Enclosure.gif"" width=""35"" height=""17"" />Accompanying enclosure from server")
-                        If enclosureNode.Attributes("Type").InnerText <> "" Then w.Write(" - type is " & enclosureNode.Attributes("Type").InnerText)
+                        If enclosureNode.Attributes("Type").InnerText <> "" Then w.Write(" - type is " & HttpUtility.HtmlEncode(enclosureNode.Attributes("Type").InnerText))
                         If enclosureNode.Attributes("Size").InnerText <> "" AndAlso _
                             IsNumeric(enclosureNode.Attributes("Size").InnerText) AndAlso _
                             CLng(enclosureNode.Attributes("Size").InnerText) <> 0 Then
@@ -140,7 +141,7 @@ Partial Public Class frmMain
                                 If Not downloadNode.SelectSingleNode("FullFileName") Is Nothing Then
                                     If IO.File.Exists(downloadNode.SelectSingleNode("FullFileName").InnerText) Then
                                         w.Write("<p><a href=""file:///" & downloadNode.SelectSingleNode("FullFileName").InnerText.Replace("\", "/") & """")
-                                        If itemNode.SelectSingleNode("Enclosure").Attributes("Type").InnerText <> "" Then w.Write(" type=""" & itemNode.SelectSingleNode("Enclosure").Attributes("Type").InnerText & """")
+                                        If itemNode.SelectSingleNode("Enclosure").Attributes("Type").InnerText <> "" Then w.Write(" type=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Enclosure").Attributes("Type").InnerText) & """")
                                         w.WriteLine("><img src=Enclosure.gif width=""35"" height=""17"" />Accompanying enclosure from local copy.</a></p>")
                                     Else
                                         w.WriteLine("      <p><img src=Pixel.gif width=""35"" height=""1"" />This enclosure was downloaded but is not available.</p>")
@@ -164,18 +165,18 @@ Partial Public Class frmMain
                        Not itemNode.SelectSingleNode("SourceText") Is Nothing OrElse _
                        Not itemNode.SelectSingleNode("Comments") Is Nothing Then
                     w.Write("    <p class=""itemSupplementary"">")
-                    If Not itemNode.SelectSingleNode("Author") Is Nothing Then w.Write("Author:&nbsp;" & itemNode.SelectSingleNode("Author").InnerText & "&nbsp;&nbsp; ")
+                    If Not itemNode.SelectSingleNode("Author") Is Nothing Then w.Write("Author:&nbsp;" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Author").InnerText) & "&nbsp;&nbsp; ")
                     If Not itemNode.SelectSingleNode("SourceText") Is Nothing Then
                         If Not itemNode.SelectSingleNode("SourceAddress") Is Nothing Then
-                            w.Write("Source:&nbsp;<a href=""" & itemNode.SelectSingleNode("SourceAddress").InnerText & """>")
-                            w.Write(itemNode.SelectSingleNode("SourceText").InnerText & "</a>")
+                            w.Write("Source:&nbsp;<a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("SourceAddress").InnerText) & """>")
+                            w.Write(HttpUtility.HtmlEncode(itemNode.SelectSingleNode("SourceText").InnerText) & "</a>")
                         Else
-                            w.Write("Source:&nbsp;" & itemNode.SelectSingleNode("SourceText").InnerText)
+                            w.Write("Source:&nbsp;" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("SourceText").InnerText))
                         End If
                         w.Write("&nbsp;&nbsp; ")
                     End If
                     If Not itemNode.SelectSingleNode("Comments") Is Nothing Then
-                        w.Write("<a href=""" & itemNode.SelectSingleNode("Comments").InnerText & """>Comments&nbsp;on&nbsp;this&nbsp;item</a>")
+                        w.Write("<a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Comments").InnerText) & """>Comments&nbsp;on&nbsp;this&nbsp;item</a>")
                     End If
                     w.WriteLine("</p>")
                 End If
@@ -200,12 +201,12 @@ Partial Public Class frmMain
                         If itemNode.SelectSingleNode("Title").InnerText = "" Then
                             w.WriteLine("    <p>" & itemNode.SelectSingleNode("Description").InnerText & "</p>")
                         Else
-                            w.WriteLine("    <p>" & itemNode.SelectSingleNode("Title").InnerText & "</p>")
+                            w.WriteLine("    <p>" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Title").InnerText) & "</p>")
                         End If
                     ElseIf itemNode.SelectSingleNode("Title").InnerText = "" Then
-                        w.WriteLine("    <p><a href=""" & itemNode.SelectSingleNode("Link").InnerText & """>" & itemNode.SelectSingleNode("Description").InnerText & "</a></p>")
+                        w.WriteLine("    <p><a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Link").InnerText) & """>" & itemNode.SelectSingleNode("Description").InnerText & "</a></p>")
                     Else
-                        w.WriteLine("    <p><a href=""" & itemNode.SelectSingleNode("Link").InnerText & """>" & itemNode.SelectSingleNode("Title").InnerText & "</a></p>")
+                        w.WriteLine("    <p><a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Link").InnerText) & """>" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Title").InnerText) & "</a></p>")
                     End If
                 End If
             Next itemNode
@@ -225,12 +226,12 @@ Partial Public Class frmMain
                         If itemNode.SelectSingleNode("Title") Is Nothing OrElse itemNode.SelectSingleNode("Title").InnerText = "" Then
                             w.WriteLine("    <p>" & itemNode.SelectSingleNode("Description").InnerText & "</p>")
                         Else
-                            w.WriteLine("    <p>" & itemNode.SelectSingleNode("Title").InnerText & "</p>")
+                            w.WriteLine("    <p>" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Title").InnerText) & "</p>")
                         End If
                     ElseIf itemNode.SelectSingleNode("Title") Is Nothing OrElse itemNode.SelectSingleNode("Title").InnerText = "" Then
-                        w.WriteLine("    <p><a href=""" & itemNode.SelectSingleNode("Link").InnerText & """>" & itemNode.SelectSingleNode("Description").InnerText & "</a></p>")
+                        w.WriteLine("    <p><a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Link").InnerText) & """>" & itemNode.SelectSingleNode("Description").InnerText & "</a></p>")
                     Else
-                        w.WriteLine("    <p><a href=""" & itemNode.SelectSingleNode("Link").InnerText & """>" & itemNode.SelectSingleNode("Title").InnerText & "</a></p>")
+                        w.WriteLine("    <p><a href=""" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Link").InnerText) & """>" & HttpUtility.HtmlEncode(itemNode.SelectSingleNode("Title").InnerText) & "</a></p>")
                     End If
                 End If
             Next itemNode

@@ -205,7 +205,7 @@ Public Class FeedTests
     <Fact>
     Public Sub ClickingAChannelWritesChannelDetailInTheUserFolderAndTheViewMenuChangesTheTree()
         Start()
-        server.Files("feed.xml") = Rss("Two", "Alpha|http://127.0.0.1/a|Alpha text", "Beta|http://127.0.0.1/b|Beta text")
+        server.Files("feed.xml") = Rss("Two", "Alpha|http://127.0.0.1/a?q=""x""&amp;r=&lt;1&gt;|Alpha text", "Beta|http://127.0.0.1/b|Beta text")
         Channel("feed.xml")
         UpdateAllChannelsNow("", False)
         xmlSettings.SelectSingleNode("//Item[Title='Beta']/Status").InnerText = "Ignore"
@@ -215,6 +215,8 @@ Public Class FeedTests
         Click(node)
         Dim detail As String = Path.Combine(userDirectory, "ChannelDetail.html")
         Assert.Contains("Alpha text", File.ReadAllText(detail))
+        ' The link's quotes and brackets are written as text of the attribute, not as markup.
+        Assert.Contains("<a href=""http://127.0.0.1/a?q=&quot;x&quot;&amp;r=&lt;1&gt;"">Alpha</a>", File.ReadAllText(detail))
         Assert.Equal(New Uri(detail).AbsoluteUri, mainForm.Browser.LocationURL)
 
         mainForm.mnuVExpand.PerformClick()
