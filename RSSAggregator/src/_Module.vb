@@ -1349,8 +1349,8 @@ EntitiesDone:
                             ' The form body is built from the configured field names plus every
                             ' other input on the login page that has both a name and a value.
                             ' Hidden fields the site expects are therefore sent back.
-                            dataString += xmlChannel.SelectSingleNode("UIDFieldName").InnerText & "=" & xmlChannel.SelectSingleNode("UserId").InnerText
-                            dataString += "&" & xmlChannel.SelectSingleNode("PwdFieldName").InnerText & "=" & xmlChannel.SelectSingleNode("Password").InnerText
+                            dataString += xmlChannel.SelectSingleNode("UIDFieldName").InnerText & "=" & HttpUtility.UrlEncode(xmlChannel.SelectSingleNode("UserId").InnerText)
+                            dataString += "&" & xmlChannel.SelectSingleNode("PwdFieldName").InnerText & "=" & HttpUtility.UrlEncode(xmlChannel.SelectSingleNode("Password").InnerText)
                             Dim inputElementRegex As New Regex("<input[^>]*>", RegexOptions.IgnoreCase)
                             Dim inputElementmatch As Match
                             inputElementmatch = inputElementRegex.Match(pageAsString)
@@ -1370,16 +1370,11 @@ EntitiesDone:
 
                             ' The URL from the login page needs to be here.
                             Dim newHttpWebRequestAddress As String
-                            ' The post target is the first ACTION attribute on the page. A value
-                            ' starting with "/" gets the feed's host in front, and then the feed's
-                            ' scheme and "://" are put before it.
+                            ' The post target is the first ACTION attribute on the page, read
+                            ' against the feed's address as a browser reads it.
                             newHttpWebRequestAddress = ExtractValue(pageAsString, "ACTION")
-                            If newHttpWebRequestAddress.StartsWith("/") Then
-                                newHttpWebRequestAddress = itemConnection.Address.Host & newHttpWebRequestAddress
-                            End If
-                            newHttpWebRequestAddress = itemConnection.Address.Scheme & _
-                            Uri.SchemeDelimiter & newHttpWebRequestAddress
                             Try
+                                newHttpWebRequestAddress = New Uri(itemConnection.Address, newHttpWebRequestAddress).AbsoluteUri
                                 itemConnection = HttpWebRequest.Create(newHttpWebRequestAddress)
                             Catch ex As Exception
                                 RecordProblem(itemRes, xmlChannel, "Problem creating login response: " & ex.Message)
@@ -1403,11 +1398,16 @@ EntitiesDone:
 
                             ' Send the request
                             Dim TargetStream As IO.Stream
-                            TargetStream = itemConnection.GetRequestStream()
-                            Dim data() As Byte
-                            data = System.Text.Encoding.ASCII.GetBytes(dataString)
-                            TargetStream.Write(data, 0, data.Length)
-                            TargetStream.Close()
+                            Try
+                                TargetStream = itemConnection.GetRequestStream()
+                                Dim data() As Byte
+                                data = System.Text.Encoding.ASCII.GetBytes(dataString)
+                                TargetStream.Write(data, 0, data.Length)
+                                TargetStream.Close()
+                            Catch ex As Exception
+                                RecordProblem(itemRes, xmlChannel, "Problem sending user id and password: " & ex.Message)
+                                GoTo GoToNextChannel
+                            End Try
 
                             itemRes.Close()
 

@@ -5,7 +5,8 @@ Imports ICSharpCode.SharpZipLib
 ''' Serves feeds, pages and enclosures (as text) from 127.0.0.1 on a free port, off the UI thread, as a site would: each
 ''' answer carries an ETag and a matching If-None-Match gets 304; paths under gz/ and df/ are sent
 ''' gzip and deflate encoded; paths under auth/ need the basic credentials user/pw; anything not in
-''' Files gets 404. Requests records "path If-None-Match" of each request.
+''' Files gets 404; a page that starts with <html is sent as text/html with its charset. Requests
+''' records "path If-None-Match" of each request, then a post's body.
 ''' </summary>
 Friend Class FeedServer
     Implements IDisposable
@@ -36,7 +37,7 @@ Friend Class FeedServer
         Dim name As String = context.Request.Url.AbsolutePath.TrimStart("/"c)
         Dim page As String = Nothing
         SyncLock Files
-            Requests.Add(name & " " & context.Request.Headers("If-None-Match"))
+            Requests.Add(name & " " & context.Request.Headers("If-None-Match") & New StreamReader(context.Request.InputStream).ReadToEnd())
             Files.TryGetValue(name, page)
         End SyncLock
         With context.Response
@@ -60,7 +61,7 @@ Friend Class FeedServer
                         body = packed.ToArray()
                         .AddHeader("Content-Encoding", If(name.StartsWith("gz/"), "gzip", "deflate"))
                     End If
-                    .ContentType = If(name.EndsWith(".html"), "text/html", "text/xml")
+                    .ContentType = If(page.StartsWith("<html"), "text/html; charset=utf-8", "text/xml")
                     .ContentLength64 = body.Length
                     .OutputStream.Write(body, 0, body.Length)
                 End If

@@ -161,6 +161,15 @@ Public Class FeedTests
             Channel(name, If(name.StartsWith("auth/"), "<UserId>user</UserId><Password>pw</Password>", ""))
         Next
         Channel("auth/rss2.xml")
+        ' Two login pages: one posts back to an address relative to the feed's, the other to a
+        ' server that is not there.
+        Dim login As String = "<UserId>me&amp;you</UserId><Password>p+w=1</Password><PasswordPageTitle>Sign in</PasswordPageTitle><UIDFieldName>uid</UIDFieldName><PwdFieldName>pwd</PwdFieldName>"
+        server.Files("login/rss2.xml") = "<html><head><title>Sign in</title></head><body><form method=""post"" action=""check""><input name=""uid"" value="""">" & _
+            "<input type=""hidden"" name=""t"" value=""a b""></form></body></html>"
+        server.Files("login/check") = two
+        server.Files("login/dead.xml") = "<html><head><title>Sign in</title></head><body><form action=""http://127.0.0.1:1/check""></form></body></html>"
+        Channel("login/rss2.xml", login)
+        Channel("login/dead.xml", login)
 
         UpdateAllChannelsNow("", False)
 
@@ -168,11 +177,13 @@ Public Class FeedTests
             If(c.SelectSingleNode("Problem") Is Nothing, "", " " & c.SelectSingleNode("Problem").InnerText))
         Assert.Equal({"Two:Alpha=New", "One:Rdf=New", "Atom 0.3:Old=New", "Atom 1.0:New=New", "Two:Alpha=New", "Two:Alpha=New", "Two:Alpha=New",
                       "New channel: Problem getting XML document: The remote server returned an error: (404) Not Found.",
-                      "New channel: Problem getting XML document: The remote server returned an error: (401) Unauthorized."}, read)
+                      "New channel: Problem getting XML document: The remote server returned an error: (401) Unauthorized.", "Two:Alpha=New",
+                      "New channel: Problem sending user id and password: Error: ConnectFailure (Connection refused)"}, read)
+        Assert.Contains("login/check uid=me%26you&pwd=p%2bw%3d1&t=a+b", server.Requests)
         Assert.Equal("60", xmlSettings.SelectSingleNode("//Channel[2]/RequestedPollingInterval").InnerText)
         Dim saved As New XmlDocument
         saved.Load(settingsFileName)
-        Assert.Equal(7, saved.SelectNodes("//Item").Count)
+        Assert.Equal(8, saved.SelectNodes("//Item").Count)
         Assert.True(File.Exists(settingsFileName & ".bak"))
     End Sub
 
