@@ -910,7 +910,7 @@ afterScreenSaver:
 
         ' Support for sites having their own identification and login
 
-        If Not xmlChannel.SelectSingleNode("PasswordPageTitle") Is Nothing AndAlso xmlChannel.SelectSingleNode("PasswordPageTitle").InnerText <> "" AndAlso MyHttpWebResponse.ContentType.ToLower = "text/html" Then
+        If Not xmlChannel.SelectSingleNode("PasswordPageTitle") Is Nothing AndAlso xmlChannel.SelectSingleNode("PasswordPageTitle").InnerText <> "" AndAlso MyHttpWebResponse.ContentType.ToLower.StartsWith("text/html") Then
             ' Check whether the page returned is the password page.
 
             ' Get the HTML for the page
@@ -956,15 +956,11 @@ afterScreenSaver:
                 'Create the action URL for the account manager script
 
                 loginurl = ExtractValue(pageHtml, "ACTION")
-                ' Check that the action is fully specified
-                If loginurl.StartsWith("/") Then
-                    loginurl = MyHttpWebRequest.Address.Host & loginurl
-                End If
-                loginurl = MyHttpWebRequest.Address.Scheme & Uri.SchemeDelimiter & loginurl
 
                 ' Login
-                ' Create the request
+                ' Create the request, the action read against the file's address
                 Try
+                    loginurl = New Uri(MyHttpWebRequest.Address, loginurl).AbsoluteUri
                     MyHttpWebRequest = WebRequest.Create(loginurl)
                 Catch ex As Exception
                     RecordDownloadProblem(MyHttpWebResponse, xmlItem, "Problem creating login request: " & ex.Message)
@@ -986,12 +982,17 @@ afterScreenSaver:
                 MyHttpWebRequest.CookieContainer = New CookieContainer()
 
                 'Send the account and password
-                Dim requestWriter As Stream = MyHttpWebRequest.GetRequestStream()
-                Dim theEncoder As ASCIIEncoding = New ASCIIEncoding
-                Dim loginBytes() As Byte = theEncoder.GetBytes(localPostData)
-                requestWriter.Write(loginBytes, 0, loginBytes.Length)
+                Try
+                    Dim requestWriter As Stream = MyHttpWebRequest.GetRequestStream()
+                    Dim theEncoder As ASCIIEncoding = New ASCIIEncoding
+                    Dim loginBytes() As Byte = theEncoder.GetBytes(localPostData)
+                    requestWriter.Write(loginBytes, 0, loginBytes.Length)
 
-                requestWriter.Close()
+                    requestWriter.Close()
+                Catch ex As Exception
+                    RecordDownloadProblem(MyHttpWebResponse, xmlItem, "Problem sending user id and password: " & ex.Message)
+                    Exit Sub
+                End Try
 
 
                 ' Get the page/file after logging in
@@ -1003,7 +1004,7 @@ afterScreenSaver:
                     Exit Sub
                 End Try
 
-                If MyHttpWebResponse.ContentType.ToLower = "text/html" Then
+                If MyHttpWebResponse.ContentType.ToLower.StartsWith("text/html") Then
                     ' Unexpected web page encountered
                     RecordDownloadProblem(MyHttpWebResponse, xmlItem, "Login attempt failed")
                     Exit Sub
@@ -1019,7 +1020,7 @@ afterScreenSaver:
             End If
         End If
 
-        If MyHttpWebResponse.ContentType.ToLower = "text/html" Then
+        If MyHttpWebResponse.ContentType.ToLower.StartsWith("text/html") Then
             ' Unexpected web page encountered
             RecordDownloadProblem(MyHttpWebResponse, xmlItem, "Unexpected web page encountered")
             Exit Sub

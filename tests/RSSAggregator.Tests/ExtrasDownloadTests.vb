@@ -61,6 +61,26 @@ Public Class ExtrasDownloadTests
     End Sub
 
     <Fact>
+    Public Sub AnEnclosureBehindALoginPageComesFromTheLoginPostAndAFailedPostIsRecorded()
+        StartWithPodcast()
+        Dim channel As XmlNode = xmlSettings.DocumentElement.SelectSingleNode("Channels/Channel")
+        For Each setting As String() In {({"UserId", "me"}), ({"Password", "pw"}), ({"PasswordPageTitle", "Sign in"}), ({"UIDFieldName", "uid"}), ({"PwdFieldName", "pwd"})}
+            channel.AppendChild(xmlSettings.CreateElement(setting(0))).InnerText = setting(1)
+        Next
+        ' Login pages sent as text/html with a charset: one posts to an address relative to the
+        ' enclosure's, the other to a server that is not there.
+        server.Files("small.mp3") = "<html><head><title>Sign in</title></head><body><form action=""in/check""></form></body></html>"
+        server.Files("in/check") = New String("y"c, 3000)
+        server.Files("gone.mp3") = "<html><head><title>Sign in</title></head><body><form action=""http://127.0.0.1:1/check""></form></body></html>"
+
+        Aggregator.WhileAnswering(Sub(shown) If shown.Text = "Unexpected Problem" Then shown.DialogResult = DialogResult.OK, AddressOf PollAndDownload)
+
+        Assert.Contains("in/check uid=me&pwd=pw", server.Requests)
+        Assert.Equal(New String("y"c, 3000), File.ReadAllText(Item("small.mp3").SelectSingleNode("Download/FullFileName").InnerText))
+        Assert.StartsWith("Problem sending user id and password: ", Item("gone.mp3").SelectSingleNode("Download/Problem").InnerText)
+    End Sub
+
+    <Fact>
     Public Sub NothingIsFetchedOutsideTheTimeWindowAndAllowAllDownloadsTakesTheBigOneToo()
         StartWithPodcast("<TimeLimitFrom>" & Now.AddHours(2).ToString("HH:mm") & "</TimeLimitFrom><TimeLimitTo>" & Now.AddHours(3).ToString("HH:mm") & "</TimeLimitTo>")
         initForm.Timer.Interval = 100
