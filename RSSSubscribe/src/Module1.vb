@@ -306,6 +306,7 @@ Module Module1
             feedProvided = True
             NewEntryForm = New Main()
             NewEntryForm.ShowDialog()
+            CType(NewEntryForm, Main).CloseDown()
             NewEntryForm.Dispose()
             Exit Sub
         End If
@@ -330,6 +331,7 @@ Module Module1
             feedProvided = True
             NewEntryForm = New Main()
             NewEntryForm.ShowDialog()
+            CType(NewEntryForm, Main).CloseDown()
             NewEntryForm.Dispose()
             Exit Sub
         End If
@@ -549,6 +551,7 @@ Module Module1
             feedProvided = False
             NewEntryForm = New Main()
             NewEntryForm.ShowDialog()
+            CType(NewEntryForm, Main).CloseDown()
             NewEntryForm.Dispose()
             Exit Sub
         End If
@@ -572,6 +575,7 @@ Module Module1
         feedProvided = True
         NewEntryForm = New Main()
         NewEntryForm.ShowDialog()
+        CType(NewEntryForm, Main).CloseDown()
         NewEntryForm.Dispose()
     End Sub
 

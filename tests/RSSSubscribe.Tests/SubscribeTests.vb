@@ -111,13 +111,18 @@ Public Class SubscribeTests
             ' A feed link's page is fetched at the first click only (a fetch after that fails), and each
             ' click opens it in a Notepad of its own.
             site.Page("/six.rss") = "<rss version=""2.0""><channel><title>Six</title></channel></rss>"
-            ui.Start("FEED", "feed:" & site.Address & "six.rss")
+            Dim linked As Process = ui.Start("FEED", "feed:" & site.Address & "six.rss")
             For i As Integer = 1 To 3
                 Ui.Click("^Show page in Notepad$")
                 Assert.NotEqual("", Ui.Window("^Feed.xml - Notepad$"))
                 Ui.Hide("^Feed.xml - Notepad$")
                 site.Page.Clear()
             Next
+
+            ' Closing the window from its title bar ends the program as Exit does.
+            Ui.CloseByTitleBar("^Subscribe to an RSS feed$")
+            Assert.True(linked.WaitForExit(15000))
+            Assert.Empty(Directory.GetFiles(ui.Home, "Feed.xml", SearchOption.AllDirectories))
         End Using
     End Sub
 

@@ -50,6 +50,36 @@ Friend Class Ui
         Xdotool("search --onlyvisible --name """ & pattern & """ windowunmap %@")
     End Sub
 
+    ' Presses the close button on the title bar of the window whose text matches pattern: with no
+    ' window manager here, the WM_DELETE_WINDOW message that one would send is sent through Xlib.
+    Public Shared Sub CloseByTitleBar(ByVal pattern As String)
+        Dim found As String = Window(pattern)
+        Assert.True(found <> "", "no window " & pattern)
+        Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim message As New XClientMessageEvent With {.type = 33, .window = New IntPtr(CLng(found)), .format = 32,
+            .messageType = XInternAtom(display, "WM_PROTOCOLS", False), .protocol = XInternAtom(display, "WM_DELETE_WINDOW", False)}
+        XSendEvent(display, message.window, False, IntPtr.Zero, message)
+        XCloseDisplay(display)
+    End Sub
+
+    <StructLayout(LayoutKind.Explicit, Size:=192)>
+    Private Structure XClientMessageEvent
+        <FieldOffset(0)> Public type As Integer
+        <FieldOffset(32)> Public window As IntPtr
+        <FieldOffset(40)> Public messageType As IntPtr
+        <FieldOffset(48)> Public format As Integer
+        <FieldOffset(56)> Public protocol As IntPtr
+    End Structure
+
+    <DllImport("libX11.so.6")> Private Shared Function XOpenDisplay(ByVal name As IntPtr) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")> Private Shared Function XInternAtom(ByVal display As IntPtr, ByVal name As String, ByVal onlyIfExists As Boolean) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")> Private Shared Function XSendEvent(ByVal display As IntPtr, ByVal window As IntPtr, ByVal propagate As Boolean, ByVal mask As IntPtr, ByRef message As XClientMessageEvent) As Integer
+    End Function
+    <DllImport("libX11.so.6")> Private Shared Function XCloseDisplay(ByVal display As IntPtr) As Integer
+    End Function
+
     Private Shared Function Xdotool(ByVal args As String) As String
         Dim info As New ProcessStartInfo("xdotool", args)
         info.UseShellExecute = False
